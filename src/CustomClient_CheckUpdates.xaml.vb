@@ -1,0 +1,65 @@
+Imports System.Threading
+Imports System.Windows
+Imports System.Windows.Input
+Imports System.Windows.Media
+Imports System.Windows.Media.Animation
+
+Public Class CustomClient_CheckUpdates
+
+    Private Sub Grid_MouseDown(sender As Object, e As MouseButtonEventArgs)
+        DragMove()
+    End Sub
+
+    Private Sub CloseBtn_Click(sender As Object, e As RoutedEventArgs) Handles CloseBtn.Click
+        Me.Close()
+    End Sub
+    Private Sub CheckForUpdates_Click(sender As Object, e As RoutedEventArgs)
+        Dim storyboard = CType(Me.Resources("BorderGlowLoop"), Storyboard)
+        storyboard.Begin()
+
+        ' The wait runs off the UI thread, so the border may only be touched through
+        ' Dispatcher.Invoke.
+        Task.Run(Sub()
+                     Thread.Sleep(5000)
+                     Dispatcher.Invoke(Sub()
+                                           storyboard.Stop()
+                                           ' Optionally set border brush to a default color
+                                           AnimatedBorder.BorderBrush = New SolidColorBrush(Colors.LightGray)
+                                       End Sub)
+                 End Sub)
+
+        Dim timer As New System.Windows.Threading.DispatcherTimer()
+        timer.Interval = TimeSpan.FromSeconds(5)
+        AddHandler timer.Tick, Sub(s, args)
+                                   ' Stopped first so the check runs once per click;
+                                   ' DispatcherTimer ticks on the UI thread, so the queries run
+                                   ' there too.
+                                   timer.Stop()
+
+                                   Dim customClientVersion = CustomClient_AddChecker.GetCustomClientVersionFromConfig()
+                                   Dim currentVersion = CustomClient_AddChecker.GetVersionFromCustomClient()
+
+                                   ' Any mismatch opens the updater, not only an older version;
+                                   ' two empty results count as up to date.
+                                   If customClientVersion <> currentVersion Then
+                                       Me.Close()
+
+                                       Dim UpdaterWindow As New CustomClient_UpdateDownload()
+                                       UpdaterWindow.ShowDialog()
+                                   Else
+
+                                       blacktext.Text = "You're Up to Date"
+                                       TextUpdate.Text = "Everything is up to date — you’re on the latest version with improvements and fixes."
+                                       btnCheckupdate.Visibility = Visibility.Collapsed
+                                       ' OK is wired to this same handler, so pressing it runs the
+                                       ' check again.
+                                       okbtn.Visibility = Visibility.Visible
+                                   End If
+
+                               End Sub
+        timer.Start()
+
+
+        ' Simulate a delay (like checking for updates)
+    End Sub
+End Class

@@ -1,0 +1,2 @@
+Partial Public Class Layout_Tools
+End Class
