@@ -1,2 +1,0 @@
-Namespace Microsoft.Office.Core
-End Namespace
