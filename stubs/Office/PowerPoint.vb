@@ -281,10 +281,13 @@ Namespace Microsoft.Office.Interop.PowerPoint
 
     <Serializable> Public Class SlideShowTransition
         Public Property EntryEffect As PpEntryEffect = PpEntryEffect.ppEffectNone
+        Public Property AdvanceOnTime As MsoTriState = MsoTriState.msoFalse
+        Public Property AdvanceOnClick As MsoTriState = MsoTriState.msoTrue
+        Public Property AdvanceTime As Single
         Public Property Hidden As MsoTriState = MsoTriState.msoFalse
     End Class
 
-    <Serializable> Public Class Slide
+    <Serializable> Partial Public Class Slide
         Friend SlideID_ As Integer
         Friend SlideName As String
         Friend LayoutName As String
@@ -346,10 +349,13 @@ Namespace Microsoft.Office.Interop.PowerPoint
                 Return Pres.MasterData
             End Get
         End Property
-        Public ReadOnly Property Design As Design
+        ' One design a presentation here: setting it keeps that design.
+        Public Property Design As Design
             Get
                 Return Pres.MasterData.Design
             End Get
+            Set(value As Design)
+            End Set
         End Property
         Public ReadOnly Property ThemeColorScheme As ThemeColorScheme
             Get
@@ -664,6 +670,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
             End Get
         End Property
         Public ReadOnly Property Index As Integer = 1
+        Public Sub Delete()
+            Throw New COMException("A presentation keeps at least one design.")
+        End Sub
     End Class
     Public Class Designs
         Implements IEnumerable
@@ -687,6 +696,10 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Friend ReadOnly Pres As Presentation
         Friend ReadOnly Sel As Selection
         Public ReadOnly Property View As View
+        Public Property Left As Single
+        Public Property Top As Single
+        Public Property Width As Single = 1280
+        Public Property Height As Single = 720
         Friend Sub New(p As Presentation)
             Pres = p
             Sel = New Selection(Me)

@@ -339,5 +339,12 @@ Namespace Microsoft.Office.Interop.PowerPoint
                 If Links Is Nothing Then _Style = value Else Links.ForEach(Sub(l) l.Style = value)
             End Set
         End Property
+        Private _Font As New Font()
+        Public ReadOnly Property Font As Font
+            Get
+                If Links IsNot Nothing Then Return Font.Over(Links.Select(Function(l) l.Font))
+                Return _Font
+            End Get
+        End Property
     End Class
 End Namespace

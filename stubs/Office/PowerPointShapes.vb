@@ -4,7 +4,7 @@ Imports Microsoft.Office.Core
 
 Namespace Microsoft.Office.Interop.PowerPoint
 
-    <Serializable> Public Class Shapes
+    <Serializable> Partial Public Class Shapes
         Implements IEnumerable
         Friend ReadOnly Items As New List(Of Shape)
         <NonSerialized> Friend Owner As Object
@@ -135,7 +135,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
             If Pres IsNot Nothing Then Pres.Window.Sel.SelectShapes(added, True)
             Return New ShapeRange(added)
         End Function
-        Public Function PasteSpecial(Optional DataType As PpPasteDataType = PpPasteDataType.ppPasteDefault) As ShapeRange
+        Public Function PasteSpecial(Optional DataType As PpPasteDataType = PpPasteDataType.ppPasteDefault, Optional DisplayAsIcon As MsoTriState = MsoTriState.msoFalse, Optional IconFileName As String = "", Optional IconIndex As Integer = 0, Optional IconLabel As String = "", Optional Link As MsoTriState = MsoTriState.msoFalse) As ShapeRange
             Return Paste()
         End Function
         Public Sub SelectAll()
@@ -180,7 +180,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Property
     End Class
 
-    <Serializable> Public Class Shape
+    <Serializable> Partial Public Class Shape
         Friend ShapeId As Integer
         Friend ShapeName As String = ""
         Friend L, T, W, H As Single

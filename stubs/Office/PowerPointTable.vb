@@ -250,11 +250,23 @@ Namespace Microsoft.Office.Interop.PowerPoint
 
     ' A chart: its title, legend and axes carry text with a font.
     <Serializable> Public Class ChartText
-        Public Property Text As String = ""
-        Friend FontData As New Font()
+        Friend Frame As New TextFrame()
+        Public Property Text As String
+            Get
+                Return Frame.FullText
+            End Get
+            Set(value As String)
+                Frame.TextRange.Text = value
+            End Set
+        End Property
         Public ReadOnly Property Font As Font
             Get
-                Return FontData
+                Return Frame.Paras(0).Font
+            End Get
+        End Property
+        Public ReadOnly Property Format As ChartFormat
+            Get
+                Return New ChartFormat(Frame)
             End Get
         End Property
     End Class
@@ -262,8 +274,13 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Property HasTitle As Boolean
         Public ReadOnly Property AxisTitle As New ChartText()
         Public ReadOnly Property TickLabels As New ChartText()
+        Public ReadOnly Property Format As ChartFormat
+            Get
+                Return TickLabels.Format
+            End Get
+        End Property
     End Class
-    <Serializable> Public Class Chart
+    <Serializable> Partial Public Class Chart
         Public Property HasTitle As Boolean
         Public Property HasLegend As Boolean
         Public ReadOnly Property ChartTitle As New ChartText()

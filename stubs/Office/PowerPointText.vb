@@ -665,7 +665,7 @@ Namespace Microsoft.Office.Core
         End Property
     End Class
 
-    Public Class BulletFormat2
+    Partial Public Class BulletFormat2
         Private ReadOnly B As PowerPoint.BulletFormat
         Friend Sub New(b As PowerPoint.BulletFormat)
             Me.B = b
