@@ -216,46 +216,46 @@ Partial Public Class Layout_Tools
     ''' pattern: one call with no arguments, then DelayForUndo.
     ''' </summary>
     Private Sub leftAlign_Click(sender As Object, e As RoutedEventArgs) Handles leftAlign.Click
-        Arrange.Arrange_Left()
+        SelroTro.Arrange.Arrange_Left()
         DelayForUndo()
     End Sub
 
     Private Sub MiddleAlign_Click(sender As Object, e As RoutedEventArgs) Handles MiddleAlign.Click
-        Arrange.Arrange_Middle()
+        SelroTro.Arrange.Arrange_Middle()
         DelayForUndo()
     End Sub
 
     Private Sub RightAlign_Click(sender As Object, e As RoutedEventArgs) Handles RightAlign.Click
-        Arrange.Arrange_Right()
+        SelroTro.Arrange.Arrange_Right()
         DelayForUndo()
     End Sub
 
     Private Sub TopAlign_Click(sender As Object, e As RoutedEventArgs) Handles TopAlign.Click
-        Arrange.Arrange_Top()
+        SelroTro.Arrange.Arrange_Top()
         DelayForUndo()
     End Sub
 
     Private Sub CentertAlign_Click(sender As Object, e As RoutedEventArgs) Handles CentertAlign.Click
-        Arrange.Arrange_Center()
+        SelroTro.Arrange.Arrange_Center()
         DelayForUndo()
     End Sub
 
     Private Sub BottomAlign_Click(sender As Object, e As RoutedEventArgs) Handles BottomAlign.Click
-        Arrange.Arrange_Bottom()
+        SelroTro.Arrange.Arrange_Bottom()
         DelayForUndo()
     End Sub
     Private Sub HorizontalDistribution_Click(sender As Object, e As RoutedEventArgs) Handles HorizontalDistribution.Click
-        Arrange.Distribute_Horizontal()
+        SelroTro.Arrange.Distribute_Horizontal()
         DelayForUndo()
     End Sub
 
     Private Sub VerticalDistribution_Click(sender As Object, e As RoutedEventArgs) Handles VerticalDistribution.Click
-        Arrange.Distribute_Vertical()
+        SelroTro.Arrange.Distribute_Vertical()
         DelayForUndo()
     End Sub
 
     Private Sub Swap_Click(sender As Object, e As RoutedEventArgs) Handles Swap.Click
-        Arrange.Swap_Position()
+        SelroTro.Arrange.Swap_Position()
         DelayForUndo()
     End Sub
 
@@ -976,15 +976,19 @@ Partial Public Class Layout_Tools
     End Sub
 
     Private Sub First_Click(sender As Object, e As RoutedEventArgs) Handles First.Click
+        Slide_Tools.First_Slide()
     End Sub
 
     Private Sub Last_Click(sender As Object, e As RoutedEventArgs) Handles Last.Click
+        Slide_Tools.Last_Slide()
     End Sub
 
     Private Sub Previous_Click(sender As Object, e As RoutedEventArgs) Handles Previous.Click
+        Slide_Tools.Previous_Slide()
     End Sub
 
     Private Sub NextSlide_Click(sender As Object, e As RoutedEventArgs) Handles NextSlide.Click
+        Slide_Tools.Next_Slide()
     End Sub
 
     ''' <summary>

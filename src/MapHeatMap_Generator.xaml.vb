@@ -27,6 +27,7 @@ Public Class MapHeatMap_Generator
     Dim HighColor As System.Windows.Media.Color = Colors.Green
 
     Private selectedMap As String = Nothing
+    Private Const MapFolder As String = "Wellelin_Spaces/Wellelin_Resources/Wellelin_Resources_Heatmap/"
 
     Private Sub Border_MouseLeftButtonDown(sender As Object, e As MouseButtonEventArgs)
         Try
@@ -109,6 +110,26 @@ Public Class MapHeatMap_Generator
         High.Background = New SolidColorBrush(HighColor)
 
         UpdateGradientPreview()
+        LoadMapList()
+    End Sub
+
+    ''' <summary>
+    ''' Lists each map file in storage as an item named after the file, e.g. "Europe" for Europe.pptx.
+    ''' </summary>
+    Private Async Sub LoadMapList()
+        Try
+            Dim s3Config As New AmazonS3Config() With {.ServiceURL = GlobalData.endpointUrl, .ForcePathStyle = True}
+            Using s3Client As New AmazonS3Client(GlobalData.accessKey, GlobalData.secretKey, s3Config)
+                Dim response = Await s3Client.ListObjectsV2Async(New ListObjectsV2Request() With {.BucketName = GlobalData.spaceName, .Prefix = MapFolder})
+                For Each obj As S3Object In response.S3Objects
+                    If obj.Key.EndsWith(".pptx", StringComparison.OrdinalIgnoreCase) Then
+                        cmbMaps.Items.Add(New ComboBoxItem() With {.Content = Path.GetFileNameWithoutExtension(obj.Key)})
+                    End If
+                Next
+            End Using
+        Catch ex As Exception
+            Debug.WriteLine("Error listing maps: " & ex.Message)
+        End Try
     End Sub
 
     Private Sub Low_Click(sender As Object, e As RoutedEventArgs)
@@ -394,7 +415,7 @@ Public Class MapHeatMap_Generator
         Try
             Dim app = Globals.ThisAddIn.Application
             Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
-            Dim baseMapPath As String = "Wellelin_Spaces/Wellelin_Resources/Wellelin_Resources_Heatmap/"
+            Dim baseMapPath As String = MapFolder
 
             ' The returned Boolean is not checked, so colouring runs whether the map was pasted,
             ' was already on the slide, or could not be downloaded.

@@ -175,6 +175,10 @@ Public Class Theme_Colors
         Return New SolidColorBrush(Color.FromRgb(r, g, b))
     End Function
 
+    Private Sub CloseBtn_Click(sender As Object, e As RoutedEventArgs) Handles CloseBtn.Click
+        Me.Close()
+    End Sub
+
     Private Sub Btn_Fill_Red_Click(sender As Object, e As RoutedEventArgs) Handles Btn_Fill_Red.Click
         ApplyManualColor("#CC0000") ' Red
     End Sub

@@ -1,0 +1,12 @@
+Imports System.Windows.Forms.Integration
+Public Class Color_PaletteHost
+    Public Sub New()
+        ' ElementHost lets this Windows Forms control show the WPF task pane.
+        Dim elementHost As New ElementHost()
+        elementHost.Dock = DockStyle.Fill
+        Dim wpfUserControl As New SelroTro.Color_Palette()
+        elementHost.Child = wpfUserControl
+        Me.Controls.Add(elementHost)
+
+    End Sub
+End Class
