@@ -1,7 +1,8 @@
 Imports System.Windows
 
 ''' <summary>
-''' Borderless window with only a title and a close button.
+''' Borderless window that switches, through SelectionVM, between cleaning the selected slide and
+''' the whole presentation.
 ''' </summary>
 Public Class CleanupTool
 

@@ -25,6 +25,7 @@ Public Class New_GraphicElements
             bitmap.UriSource = New Uri(localImagePath, UriKind.Absolute)
             bitmap.CacheOption = BitmapCacheOption.OnLoad
             bitmap.EndInit()
+            LibraryLogo.Source = bitmap
         End If
     End Sub
 

@@ -27,6 +27,13 @@ Public Class Theme_Colors
     End Property
 
     Private Sub Theme_Colors_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        PaintThemeButtons(Me)
+    End Sub
+
+    ''' <summary>
+    ''' Also paints Color_Palette, whose swatch buttons carry the same names.
+    ''' </summary>
+    Friend Shared Sub PaintThemeButtons(root As FrameworkElement)
         Try
             ' 1. Get the theme colors directly from the slide master
             Dim app = Globals.ThisAddIn.Application
@@ -44,7 +51,7 @@ Public Class Theme_Colors
                 ' The dictionary keys must equal the buttons' x:Name values. A key with no
                 ' matching button is skipped, so renaming either side silently leaves that button
                 ' unstyled.
-                Dim btn = TryCast(Me.FindName(item.Key), Button) ' Button name matches theme color name
+                Dim btn = TryCast(root.FindName(item.Key), Button) ' Button name matches theme color name
                 If btn Is Nothing Then Continue For
 
                 Dim rgb = item.Value
@@ -96,7 +103,7 @@ Public Class Theme_Colors
         Debug.Print("Color_Palette -> CleanupResources finished")
     End Sub
 
-    Private Function LoadThemeColors(theme As ThemeColorScheme) As Dictionary(Of String, Integer)
+    Private Shared Function LoadThemeColors(theme As ThemeColorScheme) As Dictionary(Of String, Integer)
         Return New Dictionary(Of String, Integer) From {
             {"Dark1", theme.Colors(MsoThemeColorSchemeIndex.msoThemeDark1).RGB},
             {"Light1", theme.Colors(MsoThemeColorSchemeIndex.msoThemeLight1).RGB},
@@ -145,7 +152,7 @@ Public Class Theme_Colors
         End Try
     End Sub
 
-    Private Function GetThemeColorIndexFromName(colorName As String) As MsoThemeColorIndex
+    Friend Shared Function GetThemeColorIndexFromName(colorName As String) As MsoThemeColorIndex
         Select Case colorName
             Case "Dark1" : Return MsoThemeColorIndex.msoThemeColorDark1
             Case "Light1" : Return MsoThemeColorIndex.msoThemeColorLight1
@@ -167,7 +174,7 @@ Public Class Theme_Colors
     ''' Office returns colors as an integer with red in the low byte, then green, then blue. For
     ''' example &amp;H336699 gives R=&amp;H99, G=&amp;H66, B=&amp;H33, which is #996633.
     ''' </summary>
-    Private Function RgbToBrush(rgb As Integer) As SolidColorBrush
+    Private Shared Function RgbToBrush(rgb As Integer) As SolidColorBrush
         ' Each masked value is 0 to 255, so the narrowing to Byte cannot overflow.
         Dim r As Byte = rgb And &HFF
         Dim g As Byte = (rgb >> 8) And &HFF
