@@ -10,6 +10,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Friend ReadOnly AllPresentations As New Presentations()
         Friend Active As Presentation
         Friend ClipShapes As String
+        Friend SelectionChanged As EApplication_WindowSelectionChangeEventHandler
         Friend ClipSlides As String
         Friend ReadOnly Property Theme As ThemeColorScheme
             Get
@@ -18,8 +19,25 @@ Namespace Microsoft.Office.Interop.PowerPoint
         End Property
     End Module
 
+    Public Delegate Sub EApplication_WindowSelectionChangeEventHandler(Sel As Selection)
+    Public Delegate Sub EApplication_SlideShowNextSlideEventHandler(Wn As SlideShowWindow)
+
     <ComVisible(True), ProgId("PowerPoint.Application")>
     Public Class Application
+        ' Raised by the running application whenever a window's selection changes.
+        Public Custom Event WindowSelectionChange As EApplication_WindowSelectionChangeEventHandler
+            AddHandler(value As EApplication_WindowSelectionChangeEventHandler)
+                SelectionChanged = CType([Delegate].Combine(SelectionChanged, value), EApplication_WindowSelectionChangeEventHandler)
+            End AddHandler
+            RemoveHandler(value As EApplication_WindowSelectionChangeEventHandler)
+                SelectionChanged = CType([Delegate].Remove(SelectionChanged, value), EApplication_WindowSelectionChangeEventHandler)
+            End RemoveHandler
+            RaiseEvent(Sel As Selection)
+                If SelectionChanged IsNot Nothing Then SelectionChanged(Sel)
+            End RaiseEvent
+        End Event
+        ' No slide show runs in this stand-in.
+        Public Event SlideShowNextSlide As EApplication_SlideShowNextSlideEventHandler
         Public Property Visible As MsoTriState = MsoTriState.msoTrue
         Public Property WindowState As Integer
         Public ReadOnly Property Name As String = "Microsoft PowerPoint"
@@ -830,16 +848,22 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Dim sl = ShapeList.Select(Function(s) s.Slide).FirstOrDefault(Function(s) s IsNot Nothing)
             If sl IsNot Nothing Then W.View.CurrentSlide = sl
             SlideList = If(sl Is Nothing, New List(Of Slide), New List(Of Slide) From {sl})
+            Changed()
+        End Sub
+        Private Sub Changed()
+            If SelectionChanged IsNot Nothing Then SelectionChanged(Me)
         End Sub
         Friend Sub SelectSlides(slides As IEnumerable(Of Slide))
             ShapeList.Clear()
             Text = Nothing
             SlideList = slides.ToList()
             If SlideList.Count > 0 Then W.View.CurrentSlide = SlideList(0)
+            Changed()
         End Sub
         Friend Sub SelectText(t As TextRange)
             SelectShapes({t.Frame.Owner}, True)
             Text = t
+            Changed()
         End Sub
         Public ReadOnly Property Type As PpSelectionType
             Get
