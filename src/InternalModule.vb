@@ -131,7 +131,7 @@ Module InternalModule
             End With
             ' Releases the interop wrapper on each pass so the shape reference does not wait for
             ' garbage collection. shape1 is not touched after this.
-            Runtime.InteropServices.Marshal.ReleaseComObject(shape1)
+            If Runtime.InteropServices.Marshal.IsComObject(shape1) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape1)
         Next
     End Sub
 
@@ -190,8 +190,8 @@ Module InternalModule
             shape7.Top = topPos
             ' The text frame wrapper is released after the shape it came from. Neither is used
             ' again in this pass.
-            Runtime.InteropServices.Marshal.ReleaseComObject(shape7)
-            Runtime.InteropServices.Marshal.ReleaseComObject(tf7)
+            If Runtime.InteropServices.Marshal.IsComObject(shape7) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape7)
+            If Runtime.InteropServices.Marshal.IsComObject(tf7) Then Runtime.InteropServices.Marshal.ReleaseComObject(tf7)
         Next
     End Sub
 
@@ -247,8 +247,8 @@ Module InternalModule
             ' on one slide overlap.
             shape7.Left = leftPos
             shape7.Top = topPos
-            Runtime.InteropServices.Marshal.ReleaseComObject(shape7)
-            Runtime.InteropServices.Marshal.ReleaseComObject(tf7)
+            If Runtime.InteropServices.Marshal.IsComObject(shape7) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape7)
+            If Runtime.InteropServices.Marshal.IsComObject(tf7) Then Runtime.InteropServices.Marshal.ReleaseComObject(tf7)
 
             versionNumber += 1
         Next
@@ -309,8 +309,8 @@ Module InternalModule
 
                 shape8.Left = leftPos
                 shape8.Top = topPos
-                Runtime.InteropServices.Marshal.ReleaseComObject(shape8)
-                Runtime.InteropServices.Marshal.ReleaseComObject(tf8)
+                If Runtime.InteropServices.Marshal.IsComObject(shape8) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape8)
+                If Runtime.InteropServices.Marshal.IsComObject(tf8) Then Runtime.InteropServices.Marshal.ReleaseComObject(tf8)
                 ' VB checks integer overflow, so an entry of 2147483647 throws OverflowException
                 ' here after the first label has been added.
                 slideNumber += 1
@@ -375,8 +375,8 @@ Module InternalModule
 
                 shape8.Left = leftPos
                 shape8.Top = topPos
-                Runtime.InteropServices.Marshal.ReleaseComObject(shape8)
-                Runtime.InteropServices.Marshal.ReleaseComObject(tf8)
+                If Runtime.InteropServices.Marshal.IsComObject(shape8) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape8)
+                If Runtime.InteropServices.Marshal.IsComObject(tf8) Then Runtime.InteropServices.Marshal.ReleaseComObject(tf8)
             Next
         Else
 

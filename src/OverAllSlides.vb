@@ -9,7 +9,7 @@ Public Class OverAllSlides
 
     Dim appData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
     Dim defaultFolder As String = appData & "\Wellelin Inc\WellelinSetup\Resources\"
-    Dim connectionString As String = "Server=db.example;Port=25060;Database=WellelinDB;User ID=<db-user>;Password=<db-password>;"
+    Dim connectionString As String = GlobalData.connectionString
 
     Private Sub OverAllSlides_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' The "/" in the pattern is the current culture's date separator, so it is not always a
@@ -82,8 +82,7 @@ Public Class OverAllSlides
     End Sub
 
     Private Sub btnTransfer_Click(sender As Object, e As EventArgs) Handles btnTransfer.Click
-
-
+        ImportDataToExcel(txtJobID.Text)
     End Sub
 
     Private Sub ImportDataToExcel(jobID As String)

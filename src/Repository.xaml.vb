@@ -30,7 +30,7 @@ Public Class Repository
     Dim appData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
     Dim defaultFolder As String = appData + "\Wellelin Inc\WellelinSetup\Resources\Repository"
     Dim Slidefolder As String = appData + "\Wellelin Inc\WellelinSetup\Resources"
-    Dim connectionString As String = "Server=db.example;Port=25060;Database=WellelinDB;User ID=doadmin;Password=<password>;"
+    Dim connectionString As String = GlobalData.connectionString
     Dim pptPresentation As Microsoft.Office.Interop.PowerPoint.Presentation
     Private selectedSlideItem As SlideItem
 

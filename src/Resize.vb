@@ -57,7 +57,7 @@ Module Resize
             End If
 
             ' Find rightmost of ShapeRange
-            Dim lRightmost As Single = 0
+            Dim lRightmost As Single = pptShapeRange(1).Left + pptShapeRange(1).Width
             For Each poSh As PowerPoint.Shape In pptShapeRange
                 Dim lLoc As Single = poSh.Left + poSh.Width
                 ' PowerPoint ruler is top-left, so "higher" values are "more right"

@@ -18,7 +18,7 @@ Public Class SendSlides
     Private appData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
     Private defaultFolder As String = appData & "\Wellelin Inc\WellelinSetup\Resources\"
     Private LicenseKey As String = "LicenseKey.txt"
-    Private connectionString As String = "Server=db.example;Port=25060;Database=WellelinDB;User ID=doadmin;Password=<password>;"
+    Private connectionString As String = GlobalData.connectionString
 
     Private pptApp As Microsoft.Office.Interop.PowerPoint.Application
     Private presentation As Presentation

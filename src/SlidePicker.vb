@@ -20,7 +20,7 @@ Partial Public Class SlidePicker
     Dim appData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
     Dim defaultFolder As String = appData & "\Wellelin Inc\WellelinSetup\Resources\"
     Dim LicenseKey As String = "LicenseKey.txt"
-    Private connectionString As String = "Server=db.sample-host.example;Port=25060;Database=WellelinDB;User ID=<db-user>;Password=<db-password>;"
+    Private connectionString As String = GlobalData.connectionString
     Private pptApp As PowerPoint.Application
     Private presentation As PowerPoint.Presentation
     Private originalName As String

@@ -27,7 +27,7 @@ Public Class Unsplash
     Private _pptApp As Microsoft.Office.Interop.PowerPoint.Application
     Dim appData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
     Dim defaultFolder As String = appData & "\Wellelin Inc\ObsaVia Setup\ObsaVia Library\"
-    Dim connectionString As String = "Server=db.example;Port=25060;Database=testAddInDB;User ID=<db-user>;Password=<db-password>;"
+    Dim connectionString As String = GlobalData.connectionString
 
 
     Private _searchTimer As DispatcherTimer
