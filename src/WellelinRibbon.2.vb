@@ -58,12 +58,12 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Send_Bug
-    Private Sub BtnSendBug_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnSendBug_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSendBug.Click
         Other_Tools.SendBug()
     End Sub
 
     'Check_updates
-    Private Sub BtnCheckUpdates_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnCheckUpdates_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnCheckUpdates.Click
         ' Reuses an open window and brings it to the front. A window that was closed or hidden
         ' reports IsVisible as False, so a new instance replaces it.
         If CheckUpdates Is Nothing OrElse Not CheckUpdates.IsVisible Then
@@ -75,7 +75,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Send_To_Wellelin
-    Private Sub BtnSendtoWellelin_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnSendtoWellelin_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSendtoWellelin.Click
         If sendslide Is Nothing OrElse Not sendslide.IsVisible Then
             sendslide = New SendSlides()
             sendslide.Show()
@@ -85,7 +85,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Global_Check
-    Private Sub BtnGlobalCheck_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnGlobalCheck_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnGlobalCheck.Click
         ' Panes are tracked per active presentation, so this handler needs a presentation to be
         ' open.
         Dim currentPresentation = Globals.ThisAddIn.Application.ActivePresentation
@@ -145,7 +145,7 @@ Partial Public Class WellelinRibbon
     End Function
 
     ' New_Language_Setting
-    Private Sub BtnLanguageSetting_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnLanguageSetting_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnLanguageSetting.Click
         If LanguageSetting Is Nothing OrElse Not LanguageSetting.IsVisible Then
             LanguageSetting = New New_Language_Setting()
             LanguageSetting.Show()
@@ -155,7 +155,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Translate
-    Private Sub BtnTranslate_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnTranslate_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTranslate.Click
         If Translate Is Nothing OrElse Not Translate.IsVisible Then
             Translate = New TranslateUI()
             Translate.Show()
@@ -165,7 +165,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Chatbot_Data_Water
-    Private Sub BtnWellelinAI_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnWellelinAI_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnWellelinAI.Click
         ' Chatbot panes are tracked per presentation, the same way as the Global Check panes.
         Dim currentPresentation = Globals.ThisAddIn.Application.ActivePresentation
         ' Toggles the existing chatbot pane for this presentation. Unlike Global Check, its width
@@ -190,7 +190,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Activate_form
-    Private Sub BtnActivation_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnActivation_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnActivation.Click
         If Activate_Form Is Nothing OrElse Not Activate_Form.IsVisible Then
             Activate_Form = New Activate()
             Activate_Form.Show()
@@ -229,19 +229,19 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'First slide
-    Private Sub BtnFirst_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Sub BtnFirst_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnFirst.Click
         Slide_Tools.First_Slide()
     End Sub
     'Last slide
-    Private Sub BtnLast_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Sub BtnLast_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLast.Click
         Slide_Tools.Last_Slide()
     End Sub
     'Backslide
-    Private Sub BtnBack_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Sub BtnBack_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnBack.Click
         Slide_Tools.Previous_Slide()
     End Sub
     'Nextslide
-    Private Sub BtnNext_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Sub BtnNext_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnNext.Click
         Slide_Tools.Next_Slide()
     End Sub
 
@@ -266,7 +266,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'CleanupTool Window
-    Private Sub BtnCleanupTools_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnCleanupTools_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnCleanupTools.Click
         If Cleanup Is Nothing OrElse Not Cleanup.IsVisible Then
             Cleanup = New CleanupTool()
             Cleanup.Show()
@@ -402,7 +402,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'ShortcutManagerButton
-    Private Sub BtnSKeylist_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+    Private Sub BtnSKeylist_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSKeylist.Click
         If SkeyList Is Nothing OrElse Not SkeyList.IsVisible Then
             SkeyList = New ShortcutManagerWindow()
             SkeyList.Show()
@@ -427,7 +427,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'SGPT_Group
-    Private Sub BtnSgept_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSgept.Click
+    Private Sub BtnLorvavex_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnLorvavex.Click
         InternalModule.SGPTTracker
     End Sub
 
@@ -499,7 +499,7 @@ Partial Public Class WellelinRibbon
         Overall.Show()
     End Sub
 
-    Private Sub BtnLensTable_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Sub BtnLensTable_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLensTable.Click
         Try
             ' IsLoaded is False once the window has been closed, and a closed WPF window cannot be
             ' shown again, so a new one is created.
@@ -524,7 +524,7 @@ Partial Public Class WellelinRibbon
         End Try
     End Sub
 
-    Private Sub BtnLensText_Click(sender As Object, e As RibbonControlEventArgs)
+    Private Sub BtnLensText_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLensText.Click
         Try
             ' Same reuse rules as the table InfoLens window, applied to the text window.
             If Infolenstext Is Nothing OrElse Not Infolenstext.IsLoaded Then
