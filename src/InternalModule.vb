@@ -1,7 +1,7 @@
 Imports System.Windows
 
 Module InternalModule
-    Public Sub ObsaViaTracker()
+    Public Sub SCGroupTracker()
         Dim weburl As String = "https://tracker.example/sites/ClientA/Tracker.xlsx"
 
         ' Open the web browser with the link
@@ -20,7 +20,7 @@ Module InternalModule
 
         ' Open the web browser with the link
         Dim webProcess As New ProcessStartInfo(weburl)
-        ' Opens its URL the same way as ObsaViaTracker, and failures are also swallowed silently.
+        ' Opens its URL the same way as SCGroupTracker, and failures are also swallowed silently.
         Try
             Process.Start(webProcess)
         Catch
@@ -32,7 +32,7 @@ Module InternalModule
 
         ' Open the web browser with the link
         Dim webProcess As New ProcessStartInfo(weburl)
-        ' Opens its URL the same way as ObsaViaTracker, and failures are also swallowed silently.
+        ' Opens its URL the same way as SCGroupTracker, and failures are also swallowed silently.
         Try
             Process.Start(webProcess)
         Catch

@@ -8,10 +8,6 @@ Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 Imports Office = Microsoft.Office
 
 Module TextAndDataTools
-    Private ReadOnly accessKey As String = "YOUR_ACCESS_KEY"
-    Private ReadOnly secretKey As String = "YOUR_SECRET_KEY"
-    Private ReadOnly spaceName As String = "wellelin-addin"
-    Private ReadOnly endpointUrl As String = "https://fra1.digitaloceanspaces.com"
 
     Sub Top_Down()
         ' Errors are skipped silently, so a failed connection leaves that connector unattached and

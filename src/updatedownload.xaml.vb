@@ -119,6 +119,10 @@ Partial Public Class UpdateDownload
         Me.Close()
     End Sub
 
+    Private Async Function DownloadUpdateAsync(url As String) As Task
+        Await New UpdateLoader().LoadUpdateAsync(url, "SelroTroInstaller")
+    End Function
+
     Private Sub Border_MouseDown(sender As Object, e As MouseButtonEventArgs)
         DragMove()
     End Sub
