@@ -25,7 +25,10 @@ Public Class SmtpServer
             Do
                 Using client = listener.AcceptTcpClient(), stream = client.GetStream(),
                       reader As New StreamReader(stream), writer As New StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
-                    Talk(reader, writer)
+                    Try
+                        Talk(reader, writer)
+                    Catch ex As IOException ' the client hung up
+                    End Try
                 End Using
             Loop
         Catch ex As SocketException ' the listener was stopped
