@@ -154,7 +154,7 @@ Partial Public Class FormattingTaskPane
                 'Since we only care if it's wrong, we run in an if to see if the footer is correct
                 If Not FooterRule.IsFooterCorrect(currentSlide) Then
                     hasIssues = True
-                    AddCheckbox(allIssuesPanel, "Footnote Format", checkboxActions, AddressOf FooterCheckbox_Checked, AddressOf FooterCheckbox_Unchecked, AddressOf Footer_FixButtonClick, False)
+                    AddCheckbox(allIssuesPanel, "Footnote Format", checkboxActions, Sub() Footer_FixButtonClick(FooterRule, currentSlide), Sub() FooterCheckbox_Checked(FooterRule, currentSlide), Sub() FooterCheckbox_Unchecked(FooterRule, currentSlide), False)
                 End If
                 'End Footnote Text Rule
 
@@ -164,10 +164,10 @@ Partial Public Class FormattingTaskPane
                     ' ElseIf means a missing slide number is never also reported for position.
                     If SlideNumberRule.IsSlideNumberMissing(currentSlide) Then
                         hasIssues = True
-                        AddCheckbox(allIssuesPanel, "Slide Number Missing", checkboxActions, AddressOf SlideNumberCheckbox_Checked, AddressOf SlideNumberCheckbox_Unchecked, AddressOf SlideNumber_FixButtonClick, False)
+                        AddCheckbox(allIssuesPanel, "Slide Number Missing", checkboxActions, Sub() SlideNumber_FixButtonClick(SlideNumberRule, currentSlide), Sub() SlideNumberCheckbox_Checked(SlideNumberRule, currentSlide), Sub() SlideNumberCheckbox_Unchecked(SlideNumberRule, currentSlide), False)
                     ElseIf Not SlideNumberRule.IsSlideNumberPositionCorrect(currentSlide) Then
                         hasIssues = True
-                        AddCheckbox(allIssuesPanel, "Slide Number Format", checkboxActions, AddressOf SlideNumberPositionCheckbox_Checked, AddressOf SlideNumberPositionCheckbox_Unchecked, AddressOf SlideNumberPosition_FixButtonClick, False)
+                        AddCheckbox(allIssuesPanel, "Slide Number Format", checkboxActions, Sub() SlideNumberPosition_FixButtonClick(SlideNumberRule, currentSlide), Sub() SlideNumberCheckbox_Checked(SlideNumberRule, currentSlide), Sub() SlideNumberCheckbox_Unchecked(SlideNumberRule, currentSlide), False)
                     End If
                 End If
                 'End of Slide Number Rule and fix
@@ -196,13 +196,13 @@ Partial Public Class FormattingTaskPane
                                 If Not TitleFormatRule.IsFontColorCorrect(sh) Then titleFormatIssue = True
                                 If titleFormatIssue Then
                                     hasIssues = True
-                                    AddCheckbox(allIssuesPanel, "Title Format", checkboxActions, AddressOf TitleCheckbox_Checked, AddressOf TitleCheckbox_Unchecked, AddressOf Title_FixButtonClick, False)
+                                    AddCheckbox(allIssuesPanel, "Title Format", checkboxActions, Sub() Title_FixButtonClick(TitleFormatRule, sh), Sub() TitleCheckbox_Checked(TitleFormatRule, sh), Sub() TitleCheckbox_Unchecked(TitleFormatRule, sh), False)
                                 End If
                                 ' End Title Placeholder Format
                                 'Title Placeholder Position
                                 If Not TitleFormatRule.IsPositionCorrect(sh) Then
                                     hasIssues = True
-                                    AddCheckbox(allIssuesPanel, "Title Placeholder Position", checkboxActions, AddressOf TitlePositionCheckbox_Checked, AddressOf TitlePositionCheckbox_Unchecked, AddressOf Title_Position_FixButtonClick, False)
+                                    AddCheckbox(allIssuesPanel, "Title Placeholder Position", checkboxActions, Sub() Title_Position_FixButtonClick(TitleFormatRule, sh), Sub() TitleCheckbox_Checked(TitleFormatRule, sh), Sub() TitleCheckbox_Unchecked(TitleFormatRule, sh), False)
                                 End If
                                 ' End Title Placeholder Position
 
@@ -230,10 +230,10 @@ Partial Public Class FormattingTaskPane
 
                                 ' Paragraph indexes run from 1 to this count, and sourceMap is
                                 ' looked up by the same index.
-                                Dim paraCount As Integer = shapeRange(-1, -1).Count
+                                Dim paraCount As Integer = shapeRange.Paragraphs(-1, -1).Count
 
                                 For i As Integer = 1 To paraCount
-                                    Dim paraRange As TextRange2 = shapeRange(i, -1)  ' Single paragraph
+                                    Dim paraRange As TextRange2 = shapeRange.Paragraphs(i, -1)  ' Single paragraph
                                     Dim indentLevel As Integer = sourceMap(i)
 
                                     Dim mismatches As List(Of String) = DetectBulletMismatch(paraRange, indentLevel)
@@ -429,7 +429,7 @@ Partial Public Class FormattingTaskPane
                                 If Not TextFormatRule.IsTextFontNameCorrect(sh) Then
                                     hasIssues = True
                                     Dim sampleFont As String = GetSampleText(sh)
-                                    AddCheckbox(allIssuesPanel, $"Font (""{sampleFont}"")", checkboxActions, AddressOf FontCheckbox_Checked, AddressOf FontCheckbox_Unchecked, AddressOf Font_FixButtonClick, False)
+                                    AddCheckbox(allIssuesPanel, $"Font (""{sampleFont}"")", checkboxActions, Sub() Font_FixButtonClick(TextFormatRule, sh), Sub() FontCheckbox_Checked(TextFormatRule, sh), Sub() FontCheckbox_Unchecked(TextFormatRule), False)
                                 End If
 
                                 ' End of textframe for color check here
@@ -674,6 +674,7 @@ Partial Public Class FormattingTaskPane
                     headerPanel.Children.Add(slideLabel)
                     titleFormatStackPanel.Children.Add(headerPanel)
                     titleFormatStackPanel.Children.Add(allIssuesPanel)
+                    allIssuesPanel.Children.Add(fixButton)
 
                     ' Slide Number Change Here and Shape Margins.
                     'This is where you change the slide margins.  Thickness = left, top, right, bottom margins.

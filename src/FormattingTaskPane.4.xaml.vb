@@ -229,8 +229,8 @@ Partial Public Class FormattingTaskPane
                 Dim shapesBySlide As New Dictionary(Of Integer, List(Of Microsoft.Office.Interop.PowerPoint.Shape))
 
                 ' Use TryGetFirstShapeFromAction to get associated shape for each action
-                For Each fix In fixActions
-                    Dim shape = TryGetFirstShapeFromAction(fix)
+                For Each fixAction In fixActions
+                    Dim shape = TryGetFirstShapeFromAction(fixAction)
                     If shape IsNot Nothing Then
                         ' Parent is late bound, so the shape must sit on a slide. A parent without
                         ' SlideIndex throws, and the whole group is skipped.
@@ -338,8 +338,8 @@ Partial Public Class FormattingTaskPane
 
                 ' Collects the checkbox with its fix actions
                 Dim capturedFixAction As Action = Sub()
-                                                      For Each fix In fixActions
-                                                          fix.Invoke()
+                                                      For Each fixAction In fixActions
+                                                          fixAction.Invoke()
                                                       Next
                                                   End Sub
                 groupCheckboxActions(captureCheckbox) = capturedFixAction

@@ -32,8 +32,6 @@ Imports System.Drawing.Drawing2D
 Partial Public Class FormattingTaskPane
     Inherits System.Windows.Controls.UserControl
 
-    Private _contentLoaded As Boolean
-
 #Region "CHECKLIST - FUNCTION DEFINITIONS"
 
     ''' <summary>

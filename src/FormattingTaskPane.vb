@@ -9,10 +9,6 @@ Imports System.Windows.Media
 Partial Public Class FormattingTaskPane
     Inherits UserControl
 
-    Friend WithEvents BrandPassCheckedPanel As Grid
-    Friend WithEvents ResultPanel As StackPanel
-    Friend WithEvents SelectAll As CheckBox
-
     Private Function IsTableCell(shape As Microsoft.Office.Interop.PowerPoint.Shape) As Boolean
         Try
             ' Reading Parent goes through COM and can throw; any failure counts as "not a table
@@ -251,7 +247,7 @@ Partial Public Class FormattingTaskPane
                         If btn IsNot Nothing Then panel.Children.Remove(btn)
 
                         ' Find and collect the matching Border
-                        Dim issueContainer = AllIssueContainers.FirstOrDefault(Function(spj) ReferenceEquals(spj.Parent, panel))
+                        Dim issueContainer = AllIssueContainers.FirstOrDefault(Function(spj) ReferenceEquals(panel.Parent, spj))
                         If issueContainer IsNot Nothing Then
                             Dim parentBorder = TryCast(issueContainer.Parent, Border)
                             If parentBorder IsNot Nothing Then containersToRemove.Add(parentBorder)

@@ -13,15 +13,6 @@ Partial Public Class FormattingTaskPane
     Private AllCheckboxActionsByGeneral As New Dictionary(Of CheckBox, Action)
     Private checkboxActions As New Dictionary(Of CheckBox, Action)
 
-    Friend WithEvents StartScan As Button
-    Friend WithEvents BtnByGeneralWrapper As Grid
-    Friend WithEvents BtnByGeneral As Button
-    Friend WithEvents BtnRefresh As Button
-    Friend WithEvents RefreshRotateTransform As System.Windows.Media.RotateTransform
-    Friend WithEvents Start As Grid
-    Friend WithEvents BtnFixAll As Button
-    Friend WithEvents BtnFixAllGeneral As Button
-
     Private Sub UserControl_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
         'If the object is loaded again, it means the user opens the FormattingTaskPane
         'Show "Start" panel, hide "BrandPassCheckedPanel" and clear "ResultPanel" so that the user needs to start the scan again

@@ -543,6 +543,10 @@ Public Class TextFormattingRule
             MsgBox("Highlight error (with margins): " & ex.Message)
         End Try
     End Sub
+    ' The table boxes carry the same name as the text-box ones.
+    Public Sub ClearDoubleSpaceBoxesInTable()
+        ClearDoubleSpaceBoxes()
+    End Sub
     Public Sub FixDoubleSpaceAt(cellShape As PowerPoint.Shape)
         If cellShape Is Nothing OrElse Not cellShape.HasTextFrame OrElse Not cellShape.TextFrame.HasText Then Exit Sub
 
@@ -610,6 +614,9 @@ Public Class TextFormattingRule
         Catch ex As Exception
             MsgBox("FixLeadingSpaces error: " & ex.Message)
         End Try
+    End Sub
+    Public Sub ClearLeadingSpaceBoxesInTable()
+        ClearLeadingSpaceBoxes()
     End Sub
     Public Sub ShowLeadingSpaceBoxForTableCell(cellShape As PowerPoint.Shape, charIndex As Integer, Optional length As Integer = 1)
         Try
