@@ -20,8 +20,6 @@ Public Class Activate
     Private defaultFolder As String = $"{appData}\Wellelin Inc\WellelinSetup\Resources\"
     Private LicenseKey As String = "LicenseKey.txt"
 
-    Private RibbonFunction As New WellelinRibbon
-
     'Invokes a function that gets the name of the tag used to identify the Client Group
     Private groupVersion As String = GlobalData.GlobalGroupClient
 

@@ -101,6 +101,7 @@ Module CheckLicenseKey
                                                                         customConfig("Tab_Name") = If(IsDBNull(configReader("Tab_Name")), "", configReader("Tab_Name").ToString())
                                                                         customConfig("CustomClientVersion") = If(IsDBNull(configReader("CustomClientVersion")), "", configReader("CustomClientVersion").ToString())
                                                                         customConfig("InfoImage") = If(IsDBNull(configReader("InfoImage")), "", configReader("InfoImage").ToString())
+                                                                        customConfig("Client Name") = configReader("Client Name").ToString()
 
                                                                         ' Load the custom config into the ribbon
                                                                         Globals.Ribbons.WellelinRibbon.LoadCustomConfigFromDictionary(customConfig)

@@ -17,8 +17,8 @@ Partial Public Class WellelinRibbon
     ''' </summary>
     Private Sub SetBtnVisibility(btnName As String, visible As Boolean)
         Select Case btnName
-            Case "CustomTemplate" : BtnCustomLayoutTools.Visible = visible
-            Case "CustomLayoutTools" : BtnCustomTemplate.Visible = visible
+            Case "CustomTemplate" : BtnCustomTemplate.Visible = visible
+            Case "CustomLayoutTools" : BtnCustomLayoutTools.Visible = visible
             Case "CustomColorPalette" : BtnCustomColorPalette.Visible = visible
             Case "CustomGraphicElements" : BtnCustomGraphicElements.Visible = visible
             Case "CustomDecomposeTable" : BtnCustomDecomposeTable.Visible = visible
@@ -58,7 +58,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Send_Bug
-    Private Sub BtnSendBug_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSendBug.Click
+    Private Sub BtnSendBug_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSendBug.Click, BtnCustomSendBug.Click
         Other_Tools.SendBug()
     End Sub
 
@@ -74,8 +74,18 @@ Partial Public Class WellelinRibbon
         End If
     End Sub
 
+    'Custom_Check_updates
+    Private Sub BtnCustomCheckUpdates_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnCustomCheckUpdates.Click
+        If Custom_CheckUpdates Is Nothing OrElse Not Custom_CheckUpdates.IsVisible Then
+            Custom_CheckUpdates = New CustomClient_CheckUpdates()
+            Custom_CheckUpdates.Show()
+        Else
+            Custom_CheckUpdates.Activate()
+        End If
+    End Sub
+
     'Send_To_Wellelin
-    Private Sub BtnSendtoWellelin_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSendtoWellelin.Click
+    Private Sub BtnSendtoWellelin_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSendtoWellelin.Click, BtnCustomSendtoWellelin.Click
         If sendslide Is Nothing OrElse Not sendslide.IsVisible Then
             sendslide = New SendSlides()
             sendslide.Show()
@@ -85,7 +95,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Global_Check
-    Private Sub BtnGlobalCheck_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnGlobalCheck.Click
+    Private Sub BtnGlobalCheck_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnGlobalCheck.Click, BtnCustomGlobalCheck.Click
         ' Panes are tracked per active presentation, so this handler needs a presentation to be
         ' open.
         Dim currentPresentation = Globals.ThisAddIn.Application.ActivePresentation
@@ -111,6 +121,9 @@ Partial Public Class WellelinRibbon
             AddHandler GlobalTaskPane.VisibleChanged, AddressOf GlobalTaskPane_VisibleChanged
             GlobalTaskPane.Visible = True
         End If
+    End Sub
+
+    Private Sub GlobalTaskPane_VisibleChanged(sender As Object, e As EventArgs)
     End Sub
 
     'Get Dimension size
@@ -145,7 +158,7 @@ Partial Public Class WellelinRibbon
     End Function
 
     ' New_Language_Setting
-    Private Sub BtnLanguageSetting_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnLanguageSetting.Click
+    Private Sub BtnLanguageSetting_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnLanguageSetting.Click, BtnCustomLanguageSetting.Click
         If LanguageSetting Is Nothing OrElse Not LanguageSetting.IsVisible Then
             LanguageSetting = New New_Language_Setting()
             LanguageSetting.Show()
@@ -155,7 +168,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Translate
-    Private Sub BtnTranslate_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTranslate.Click
+    Private Sub BtnTranslate_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTranslate.Click, BtnCustomTranslation.Click
         If Translate Is Nothing OrElse Not Translate.IsVisible Then
             Translate = New TranslateUI()
             Translate.Show()
@@ -165,7 +178,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Chatbot_Data_Water
-    Private Sub BtnWellelinAI_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnWellelinAI.Click
+    Private Sub BtnWellelinAI_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnWellelinAI.Click, BtnCustomWellelinAI.Click
         ' Chatbot panes are tracked per presentation, the same way as the Global Check panes.
         Dim currentPresentation = Globals.ThisAddIn.Application.ActivePresentation
         ' Toggles the existing chatbot pane for this presentation. Unlike Global Check, its width
@@ -189,8 +202,11 @@ Partial Public Class WellelinRibbon
 
     End Sub
 
+    Private Sub w_VisibleChanged(sender As Object, e As EventArgs)
+    End Sub
+
     'Activate_form
-    Private Sub BtnActivation_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnActivation.Click
+    Private Sub BtnActivation_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnActivation.Click, BtnCustomActivation.Click
         If Activate_Form Is Nothing OrElse Not Activate_Form.IsVisible Then
             Activate_Form = New Activate()
             Activate_Form.Show()
@@ -200,53 +216,53 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'WIP
-    Private Sub BtnWIP_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnWIP.Click
+    Private Sub BtnWIP_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnWIP.Click, BtnCustomWIP.Click
         Slide_Tools.Sticker("wip")
     End Sub
 
     'Draft
-    Private Sub BtnDraft_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnDraft.Click
+    Private Sub BtnDraft_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnDraft.Click, BtnCustomDraft.Click
         Slide_Tools.Sticker("draft")
     End Sub
 
     'Under_Review
-    Private Sub BtnUnderReview_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnUnderReview.Click
+    Private Sub BtnUnderReview_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnUnderReview.Click, BtnCustomUnderReview.Click
         Slide_Tools.Sticker("underreview")
     End Sub
 
     'Finalized
-    Private Sub BtnFinalized_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnFinalized.Click
+    Private Sub BtnFinalized_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnFinalized.Click, BtnCustomFinalized.Click
         Slide_Tools.Sticker("finalized")
     End Sub
 
     'Need_Revision
-    Private Sub BtnNeedRevision_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnNeedRevision.Click
+    Private Sub BtnNeedRevision_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnNeedRevision.Click, BtnCustomNeedRevision.Click
         Slide_Tools.Sticker("needrevision")
     End Sub
     'Placerholder
-    Private Sub BtnPlaceholder_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnPlaceholder.Click
+    Private Sub BtnPlaceholder_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnPlaceholder.Click, BtnCustomPlaceholder.Click
         Slide_Tools.Sticker("placeholder")
     End Sub
 
     'First slide
-    Private Sub BtnFirst_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnFirst.Click
+    Private Sub BtnFirst_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnFirst.Click, BtnCustomFirst.Click
         Slide_Tools.First_Slide()
     End Sub
     'Last slide
-    Private Sub BtnLast_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLast.Click
+    Private Sub BtnLast_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLast.Click, BtnCustomLast.Click
         Slide_Tools.Last_Slide()
     End Sub
     'Backslide
-    Private Sub BtnBack_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnBack.Click
+    Private Sub BtnBack_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnBack.Click, BtnCustomBack.Click
         Slide_Tools.Previous_Slide()
     End Sub
     'Nextslide
-    Private Sub BtnNext_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnNext.Click
+    Private Sub BtnNext_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnNext.Click, BtnCustomNext.Click
         Slide_Tools.Next_Slide()
     End Sub
 
     'Graphic_Elements
-    Private Sub BtnGraphicElements_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnGraphicElements.Click
+    Private Sub BtnGraphicElements_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnGraphicElements.Click, BtnCustomGraphicElements.Click
         If graphicelements Is Nothing OrElse Not graphicelements.IsVisible Then
             graphicelements = New New_GraphicElements()
             graphicelements.Show()
@@ -256,7 +272,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'User_Info
-    Private Sub BtnInfo_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnInfo.Click
+    Private Sub BtnInfo_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnInfo.Click, CustomInfoClient.Click
         If UIinfo Is Nothing OrElse Not UIinfo.IsVisible Then
             UIinfo = New UserInfoUI()
             UIinfo.Show()
@@ -266,7 +282,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'CleanupTool Window
-    Private Sub BtnCleanupTools_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnCleanupTools.Click
+    Private Sub BtnCleanupTools_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnCleanupTools.Click, BtnCustomCleanupTools.Click
         If Cleanup Is Nothing OrElse Not Cleanup.IsVisible Then
             Cleanup = New CleanupTool()
             Cleanup.Show()
@@ -276,31 +292,31 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'User_Manual_Link
-    Private Sub BtnUserManual_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnUserManual.Click
+    Private Sub BtnUserManual_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnUserManual.Click, BtnCustomUserManual.Click
         Other_Tools.UserManualAsync()
     End Sub
 
     'Template_Link
-    Private Sub BtnTemplate_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTemplate.Click
+    Private Sub BtnTemplate_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTemplate.Click, BtnCustomTemplate.Click
         Other_Tools.TemplateAsync()
     End Sub
 
     'Layout_Tools
-    Private Sub BtnLayoutTools_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnLayoutTools.Click
+    Private Sub BtnLayoutTools_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnLayoutTools.Click, BtnCustomLayoutTools.Click
         Asset_Group.OpenLayout_Tools()
     End Sub
 
     'ColorPalette
-    Private Sub BtnColorPalette_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnColorPalette.Click
+    Private Sub BtnColorPalette_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnColorPalette.Click, BtnCustomColorPalette.Click
         Asset_Group.OpenColor_Pallete()
     End Sub
     'Arrange_Circular
-    Private Sub BtnArrangeCircle_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnArrangeCircle.Click
+    Private Sub BtnArrangeCircle_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnArrangeCircle.Click, BtnCustomArrangeCircle.Click
         Slide_Layout.Circular_Arrange()
     End Sub
 
     'Select_Similar_Shape
-    Private Sub BtnSelectSimilar_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSelectSimilar.Click
+    Private Sub BtnSelectSimilar_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSelectSimilar.Click, BtnCustomSelectSimilar.Click
         If SimilarShape Is Nothing OrElse Not SimilarShape.IsVisible Then
             SimilarShape = New SelectShape()
             SimilarShape.Show()
@@ -310,7 +326,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Multiply_Shapes
-    Private Sub BtnMultiplyShapes_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnMultiplyShapes.Click
+    Private Sub BtnMultiplyShapes_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnMultiplyShapes.Click, BtnCustomMultiplyShapes.Click
         If MDS Is Nothing OrElse Not MDS.IsVisible Then
             MDS = New Multiply()
             MDS.Show()
@@ -320,17 +336,17 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Angle_Format
-    Private Sub BtnAngleFormat_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnAngleFormat.Click
+    Private Sub BtnAngleFormat_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnAngleFormat.Click, BtnCustomAngleFormat.Click
         Slide_Layout.Anglecontrol()
     End Sub
 
     'Shape_Count
-    Private Sub BtnShapeCount_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnShapeCount.Click
+    Private Sub BtnShapeCount_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnShapeCount.Click, BtnCustomShapeCount.Click
         Slide_Layout.Shape_Count
     End Sub
 
     'Set_Margin
-    Private Sub BtnSetMargin_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSetMargin.Click
+    Private Sub BtnSetMargin_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSetMargin.Click, BtnCustomSetMargin.Click
         If Margin Is Nothing OrElse Not Margin.IsVisible Then
             Margin = New SetMargin()
             Margin.Show()
@@ -340,27 +356,27 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Top_down
-    Private Sub BtnTopDown_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTopDown.Click
+    Private Sub BtnTopDown_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTopDown.Click, BtnCustomTopDown.Click
         TextAndDataTools.Top_Down
     End Sub
 
     'Down_Left
-    Private Sub BtnDownLeft_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnDownLeft.Click
+    Private Sub BtnDownLeft_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnDownLeft.Click, BtnCustomDownLeft.Click
         TextAndDataTools.Down_Left
     End Sub
 
     'Replace_Text
-    Private Sub BtnReplaceText_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnReplaceText.Click
+    Private Sub BtnReplaceText_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnReplaceText.Click, BtnCustomReplaceText.Click
         TextAndDataTools.ReplaceText
     End Sub
 
     'Remove_Text
-    Private Sub BtnRemovedText_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnRemovedText.Click
+    Private Sub BtnRemovedText_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnRemovedText.Click, BtnCustomRemoveText.Click
         TextAndDataTools.Remove_Text
     End Sub
 
     'Guestimate
-    Private Sub BtnGuestimate_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnGuestimate.Click
+    Private Sub BtnGuestimate_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnGuestimate.Click, BtnCustomGuestimate.Click
         If Guestimate Is Nothing OrElse Not Guestimate.IsVisible Then
             Guestimate = New ChartGuestimator
             ' Stays above all other windows for as long as it is open.
@@ -372,27 +388,27 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Instruction
-    Private Sub BtnInstruction_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnInstruction.Click
+    Private Sub BtnInstruction_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnInstruction.Click, BtnCustomInstruction.Click
         TextAndDataTools.InstructionAsync
     End Sub
 
     'Merge_Text
-    Private Sub BtnMergeText_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnMergeText.Click
+    Private Sub BtnMergeText_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnMergeText.Click, BtnCustomMergeText.Click
         TextAndDataTools.Mergetext
     End Sub
 
     'Split_Text
-    Private Sub BtnSplitText_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSplitText.Click
+    Private Sub BtnSplitText_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSplitText.Click, BtnCustomSplitText.Click
         TextAndDataTools.SplitText
     End Sub
 
     'Decompose_Table
-    Private Sub BtnDecomposetable_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnDecomposetable.Click
+    Private Sub BtnDecomposetable_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnDecomposetable.Click, BtnCustomDecomposeTable.Click
         Other_Tools.DecomposedTable
     End Sub
 
     'Tablet_Align
-    Private Sub BtnTableAlign_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTableAlign.Click
+    Private Sub BtnTableAlign_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTableAlign.Click, BtnCustomTableAlign.Click
         If Table Is Nothing OrElse Not Table.IsVisible Then
             Table = New Table_Align()
             Table.Show()
@@ -402,7 +418,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'ShortcutManagerButton
-    Private Sub BtnSKeylist_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSKeylist.Click
+    Private Sub BtnSKeylist_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnSKeylist.Click, BtnCustomSkeyList.Click
         If SkeyList Is Nothing OrElse Not SkeyList.IsVisible Then
             SkeyList = New ShortcutManagerWindow()
             SkeyList.Show()
@@ -412,7 +428,7 @@ Partial Public Class WellelinRibbon
     End Sub
 
     'Color_Codes
-    Private Sub BtnColorCodes_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnColorCodes.Click
+    Private Sub BtnColorCodes_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnColorCodes.Click, BtnCustomColorCodes.Click
         Slide_Tools.Display_RGB_Hex
     End Sub
 
@@ -499,7 +515,7 @@ Partial Public Class WellelinRibbon
         Overall.Show()
     End Sub
 
-    Private Sub BtnLensTable_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLensTable.Click
+    Private Sub BtnLensTable_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLensTable.Click, BtnCustomLensTable.Click
         Try
             ' IsLoaded is False once the window has been closed, and a closed WPF window cannot be
             ' shown again, so a new one is created.
@@ -524,7 +540,7 @@ Partial Public Class WellelinRibbon
         End Try
     End Sub
 
-    Private Sub BtnLensText_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLensText.Click
+    Private Sub BtnLensText_Click(sender As Object, e As RibbonControlEventArgs) Handles BtnLensText.Click, BtnCustomLensText.Click
         Try
             ' Same reuse rules as the table InfoLens window, applied to the text window.
             If Infolenstext Is Nothing OrElse Not Infolenstext.IsLoaded Then
@@ -546,7 +562,7 @@ Partial Public Class WellelinRibbon
 
     'Create Heatmap with Table
 
-    Private Sub BtnTableHM_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTableHM.Click
+    Private Sub BtnTableHM_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnTableHM.Click, BtnCustomTableHeatmap.Click
         ' Creates a new generator window on every click, with no reuse.
         Dim hm As New TableHeatMap_Generator()
         hm.Show()
@@ -554,11 +570,128 @@ Partial Public Class WellelinRibbon
 
     'Create a Heatmap with map
 
-    Private Sub BtnMapHM_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnMapHM.Click
+    Private Sub BtnMapHM_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnMapHM.Click, BtnCustomMapHeatmap.Click
         ' Creates a new generator window on every click, with no reuse.
         Dim Mhm As New MapHeatMap_Generator()
         Mhm.Show()
     End Sub
+
+    'Ribbon_Load
+    Private Sub WellelinRibbon_Load(sender As Object, e As RibbonUIEventArgs) Handles MyBase.Load
+        Dim licensed As Boolean = False
+        Try
+            Dim key As String = ReadLK(GlobalData.defaultFolder & GlobalData.LicenseKey)
+            Dim expiry As Date
+            ' A key past its expiry date does not count as valid.
+            licensed = CheckLK(key) AndAlso Not (Date.TryParse(GetExpiryDate(key), expiry) AndAlso expiry < Date.Today)
+        Catch ex As Exception
+            MsgBox("The licence could not be checked: " & ex.Message)
+        End Try
+        GlobalGroupClient = groupClient
+
+        ' Not licensed: only the Activation group of the Home tab. CustomClient: only the Custom Client tab.
+        CustomClientTab.Visible = licensed AndAlso groupClient = "CustomClient"
+        WellelinHome.Visible = Not CustomClientTab.Visible
+        For Each grp In WellelinHome.Groups
+            grp.Visible = licensed
+        Next
+        GrpInternal.Visible = licensed AndAlso (groupClient = "Wellelin" OrElse groupClient = "Admin")
+        GrpActivation.Visible = Not licensed OrElse groupClient = "Free"
+
+        Try
+            Dim latest, current As String
+            If groupClient = "CustomClient" Then
+                latest = CustomClient_AddChecker.GetVersionFromCustomClient()
+                current = CustomClient_AddChecker.GetCustomClientVersionFromConfig()
+            Else
+                latest = AddInChecker.CheckForUpdates()
+                current = VersionNow
+            End If
+            If latest <> "" AndAlso latest <> current Then
+                Dim notice As New UpdateNotification()
+                notice.Show()
+            End If
+        Catch ex As Exception
+            MsgBox("Could not check for updates: " & ex.Message)
+        End Try
+
+        ShortCutTimer.Interval = 100
+        ShortCutTimer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Sets up the Custom Client tab from the client's WV_Config row (or its licence cache). A custom_*
+    ''' value names the buttons of its group that are shown, comma-separated ("1": all of them; empty
+    ''' or "0": the group is hidden); a cf_ flag ("1"/"0") shows or hides the one button it names.
+    ''' </summary>
+    Friend Sub LoadCustomConfigFromDictionary(config As Dictionary(Of String, String))
+        Dim groups As New Dictionary(Of String, (Group As RibbonGroup, Buttons As String)) From {
+            {"custom_Info", (CustomInfo, "")},
+            {"custom_Asset", (CustomAsset, "CustomTemplate,CustomLayoutTools,CustomColorPalette,CustomGraphicElements")},
+            {"custom_Tabletools", (CustomTableTools, "CustomDecomposeTable,CustomTableAlign,CustomHeatmap")},
+            {"custom_ShapeLayoutTools", (CustomShapeLayoutTools, "CustomArrangeCircle,CustomSelectSimilar,CustomMultiplyShapes,CustomAngleFormat,CustomShapeCount,CustomSetMargin")},
+            {"custom_TextDataTools", (CustomTextDataTools, "Connector,CustomReplaceText,CustomRemovedText,CustomGuestimate,CustomMergeText,CustomSplitText")},
+            {"custom_SlideTools", (CustomSlideTools, "CustomSticker,CustomColorCodes,CustomFirst,CustomLast,CustomBack,CustomNext")},
+            {"custom_AITools", (CustomAITools, "CustomLanguageSetting,CustomTranslation,CustomWellelinAI")},
+            {"custom_OtherTools", (CustomOtherTools, "CustomSendToWellelin,CustomSendBug,CustomCheckforUpdates,CustomSkeylist,CustomCleanupTools,CustomGlobalCheck,CustomInfoLens")},
+            {"custom_Activation", (CustomActivation, "")}
+        }
+        For Each g In groups
+            Dim value As String = config(g.Key).Trim()
+            Dim shown = value.Split(","c).Select(Function(n) n.Trim())
+            g.Value.Group.Visible = value <> "" AndAlso value <> "0"
+            For Each btn In g.Value.Buttons.Split(","c)
+                SetBtnVisibility(btn, value = "1" OrElse shown.Contains(btn))
+            Next
+        Next
+        For Each flag In config.Where(Function(p) p.Key.StartsWith("cf_"))
+            SetBtnVisibility(flag.Key.Substring(3), flag.Value = "1")
+        Next
+        BtnCustomSlideSize.Visible = False
+
+        If config("Tab_Name") <> "" Then CustomClientTab.Label = config("Tab_Name")
+        If System.IO.File.Exists(config("InfoImage")) Then CustomInfoClient.Image = Image.FromFile(config("InfoImage"))
+        GlobalData.CustomClientVersion = config("CustomClientVersion")
+        ' Licence caches written before the client name was kept have none.
+        If config.ContainsKey("Client Name") Then GlobalData.clientName = config("Client Name")
+    End Sub
+
+    ' Shortcut Manager commands and the module Sub each one runs.
+    Private ReadOnly ShortcutCommands As New Dictionary(Of String, Action) From {
+        {"Arrange_Left", AddressOf Arrange.Arrange_Left}, {"Arrange_Right", AddressOf Arrange.Arrange_Right},
+        {"Arrange_Top", AddressOf Arrange.Arrange_Top}, {"Arrange_Bottom", AddressOf Arrange.Arrange_Bottom},
+        {"Arrange_Center", AddressOf Arrange.Arrange_Center}, {"Arrange_Middle", AddressOf Arrange.Arrange_Middle},
+        {"Distribute_Vertical", AddressOf Arrange.Distribute_Vertical}, {"Distribute_Horizontal", AddressOf Arrange.Distribute_Horizontal},
+        {"Same_Width", AddressOf Resize.Same_Width}, {"Same_Height", AddressOf Resize.Same_Height}, {"Same_Size", AddressOf Resize.Same_Size},
+        {"Swap_Position", AddressOf Arrange.Swap_Position}, {"Set_Margin", Sub() BtnSetMargin_Click(Nothing, Nothing)},
+        {"Merge_Text", AddressOf TextAndDataTools.Mergetext}, {"Split_Text", AddressOf TextAndDataTools.SplitText}
+    }
+    Private Shortcuts As New List(Of ShortcutDefinition)
+    Private ShortcutsWritten As Date
+
+    'Shortcut keys
+    Private Sub ShortCutTimer_Tick(sender As Object, e As EventArgs) Handles ShortCutTimer.Tick
+        ' The bindings the Shortcut Manager saves, read again whenever it has written them.
+        Dim file As String = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "WellelinPlus", "shortcuts.json")
+        If System.IO.File.Exists(file) AndAlso System.IO.File.GetLastWriteTime(file) <> ShortcutsWritten Then
+            ShortcutsWritten = System.IO.File.GetLastWriteTime(file)
+            Shortcuts = System.Text.Json.JsonSerializer.Deserialize(Of List(Of ShortcutDefinition))(System.IO.File.ReadAllText(file))
+        End If
+
+        Dim command As String = If(Key_LeftAlign(), "Arrange_Left", Nothing)
+        For Each s In Shortcuts
+            If KeyDown(s.Key) AndAlso s.Ctrl = KeyDown("ControlKey") AndAlso s.Shift = KeyDown("ShiftKey") AndAlso s.Alt = KeyDown("Menu") Then command = s.Command
+        Next
+        ' A command runs once while its keys are held.
+        If command <> shortCutKey Then
+            shortCutKey = command
+            If command IsNot Nothing Then ShortcutCommands(command)()
+        End If
+    End Sub
+
+    Private Function KeyDown(key As String) As Boolean
+        Return GetAsyncKeyState([Enum].Parse(GetType(Keys), key)) < 0
+    End Function
 
     Private Function Key_LeftAlign() As Boolean
         ' GetAsyncKeyState returns a negative value while a key is down. This is True only when X

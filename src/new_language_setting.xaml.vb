@@ -72,6 +72,7 @@ Public Class New_Language_Setting
             Globals.Ribbons.WellelinRibbon.BtnLanguageSetting.Label =
             If(String.IsNullOrEmpty(abbreviation), "Language Setting",
             $"Language Setting ({abbreviation})")
+            Globals.Ribbons.WellelinRibbon.BtnCustomLanguageSetting.Label = Globals.Ribbons.WellelinRibbon.BtnLanguageSetting.Label
 
             ' The message box is modal, so the slide walk below starts only after it is dismissed.
             MessageBox.Show("Language applied successfully!")
