@@ -82,6 +82,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
         Public Function AddShape(Type As MsoAutoShapeType, Left As Single, Top As Single, Width As Single, Height As Single) As Shape
             Dim s = NewShape(MsoShapeType.msoAutoShape, Left, Top, Width, Height)
             s.AutoShapeType = Type
+            If Type = MsoAutoShapeType.msoShapeRoundedRectangle Then s.Adjustments.Values.Add(0.16667F)
             s.FillData.ForeColor.RGB = &HC47244
             s.LineData.ForeColor.RGB = &H7A3E1F
             s.FrameData.Paras(0).Format.Alignment = PpParagraphAlignment.ppAlignCenter
