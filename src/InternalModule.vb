@@ -6,6 +6,8 @@ Module InternalModule
 
         ' Open the web browser with the link
         Dim webProcess As New ProcessStartInfo(weburl)
+        ' Mono hands no URL to the shell itself: there xdg-open opens it.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then webProcess = New ProcessStartInfo("xdg-open", weburl)
         ' Process.Start on a URL opens it with the default handler, because UseShellExecute
         ' defaults to True on .NET Framework. Any failure is swallowed and the user sees no
         ' message.
@@ -20,6 +22,7 @@ Module InternalModule
 
         ' Open the web browser with the link
         Dim webProcess As New ProcessStartInfo(weburl)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then webProcess = New ProcessStartInfo("xdg-open", weburl)
         ' Opens its URL the same way as SCGroupTracker, and failures are also swallowed silently.
         Try
             Process.Start(webProcess)
@@ -32,6 +35,7 @@ Module InternalModule
 
         ' Open the web browser with the link
         Dim webProcess As New ProcessStartInfo(weburl)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then webProcess = New ProcessStartInfo("xdg-open", weburl)
         ' Opens its URL the same way as SCGroupTracker, and failures are also swallowed silently.
         Try
             Process.Start(webProcess)
@@ -44,6 +48,7 @@ Module InternalModule
 
         ' Open the web browser with the link
         Dim webProcess As New ProcessStartInfo(weburl)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then webProcess = New ProcessStartInfo("xdg-open", weburl)
         ' The %20 in the URL is an encoded space. It opens and swallows failures like the other
         ' tracker routines.
         Try

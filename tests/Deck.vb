@@ -1,5 +1,8 @@
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 
+' One running PowerPoint and one set of open dialogs: the tests take turns.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' A fresh stand-in presentation for a test, opened in the running PowerPoint that the add-in sees.
 Module Deck
     ' Starts the add-in against the running PowerPoint once, as the host does.
@@ -34,6 +37,7 @@ Module Dialogs
                 Dim n = 0
                 While Not done
                     Threading.Thread.Sleep(50)
+                    If done Then Exit While
                     For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
                         If known.Contains(f) Then Continue For
                         known.Add(f)

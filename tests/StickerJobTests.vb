@@ -13,7 +13,7 @@ Public Class StickerJobTests
         Dim dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
         Dim log = Path.Combine(dir, "opened")
         File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> '" & log & "'" & vbLf)
-        Shell("chmod +x '" & Path.Combine(dir, "xdg-open") & "'", AppWinStyle.Hide, True)
+        Process.Start("chmod", "+x " & Path.Combine(dir, "xdg-open")).WaitForExit()
         Environment.SetEnvironmentVariable("PATH", dir & ":" & Environment.GetEnvironmentVariable("PATH"))
         InternalModule.SCGroupTracker()
         InternalModule.OctaTracker()
@@ -49,8 +49,8 @@ Public Class StickerJobTests
         Dim slide = NewSlide(2)
         Dim pres = slide.Parent
         pres.Slides.Range({1, 2}).Select()
-        Answer(AddressOf InternalModule.Slide_No_Stickers, "4")
-        Answer(AddressOf InternalModule.Same_Slide_No_Stickers, "7")
+        Answering(AddressOf InternalModule.Slide_No_Stickers, "4")
+        Answering(AddressOf InternalModule.Same_Slide_No_Stickers, "7")
         Assert.Equal({"Slide 4", "Slide 7"}, Texts(pres.Slides(1)))
         Assert.Equal({"Slide 5", "Slide 7"}, Texts(pres.Slides(2)))
         Assert.Equal({-100.0F, 35.0F}, {pres.Slides(2).Shapes(1).Left, pres.Slides(2).Shapes(1).Top})

@@ -1,26 +1,4 @@
-Imports System.Windows.Forms
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
-
-' Answers the modal dialogs a job opens (InputBox, MsgBox): a timer ticking inside their loop types the next
-' reply into the dialog's text box, if it has one, and presses OK. Gives the captions of the dialogs answered.
-Module Dialogs
-    Function Answer(job As Action, ParamArray replies As String()) As List(Of String)
-        Dim captions As New List(Of String)
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                       Dim box = f.Controls.OfType(Of TextBox)().FirstOrDefault()
-                                       If box IsNot Nothing Then box.Text = replies(captions.Count)
-                                       captions.Add(f.Text)
-                                       f.DialogResult = DialogResult.OK
-                                   Next
-                               End Sub
-            t.Start()
-            job()
-        End Using
-        Return captions
-    End Function
-End Module
 
 ' TextAndDataTools and Slide_Tools jobs on a stand-in deck.
 Public Class TextAndSlideJobTests
@@ -30,8 +8,8 @@ Public Class TextAndSlideJobTests
         Dim a = Box(slide, 10, 10, 80, 40), b = Box(slide, 200, 10, 80, 40)
         a.TextFrame.TextRange.Text = "old" : b.TextFrame.TextRange.Text = "old too"
         slide.Shapes.Range({a.Name, b.Name}).Select()
-        Dim asked = Answer(AddressOf TextAndDataTools.ReplaceText, "new", "")
-        Assert.Equal({"Set Text", ""}, asked)
+        Dim said = Answering(AddressOf TextAndDataTools.ReplaceText, "new")
+        Assert.Contains("Text applied to 2 element(s).", said(1))
         Assert.Equal("new", a.TextFrame.TextRange.Text)
         Assert.Equal("new", b.TextFrame.TextRange.Text)
     End Sub
