@@ -250,9 +250,9 @@ Partial Public Class FormattingTaskPane
                                     ' "Paragraphs 2, 5".
                                     Dim paragraphList As String = String.Join(", ", mismatchParagraphs)
 
-                                    ' This entry has no unchecked or fix-button action. The
-                                    ' checked action builds a new rule object from this shape's
-                                    ' paragraphData each time it runs.
+                                    ' This entry has no hover or leave action. Its fix builds a
+                                    ' new rule object from this shape's paragraphData each time
+                                    ' it runs.
                                     AddCheckbox(allIssuesPanel, $"Bullet Format and Indents (Paragraphs {paragraphList})", checkboxActions,
                                                 Sub()
                                                     Dim bulletRule As New BulletLevelFormattingPerRule()
@@ -381,8 +381,8 @@ Partial Public Class FormattingTaskPane
                                     TextFormatRule.ClearDoubleSpaceBoxes()
                                     Dim doubleSpaceMatches = TextFormatRule.GetDoubleSpaceMatches(sh)
 
-                                    ' For double spaces, the same clear action serves as both the
-                                    ' unchecked and the fix action.
+                                    ' For double spaces, the same clear action serves on hover and
+                                    ' on leaving the row.
                                     For Each doubleSpaceData In doubleSpaceMatches
                                         ' Extract variables from the tuple
                                         Dim currentText As String = doubleSpaceData.Item1
