@@ -1,5 +1,7 @@
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' A fresh stand-in presentation for a test, opened in the running PowerPoint that the add-in sees.
 Module Deck
     ' Starts the add-in against the running PowerPoint once, as the host does.
