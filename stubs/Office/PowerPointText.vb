@@ -266,6 +266,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
                 Return New TextRange(Frame, p(0).St, p.Last().St + p.Last().Len - p(0).St, unit)
             End If
             If start > p.Count Then Return New TextRange(Frame, St + Len, 0, unit)
+            If length < 1 Then length = 1
             Dim last = p(Math.Min(start + length - 1, p.Count) - 1)
             Return New TextRange(Frame, p(start - 1).St, last.St + last.Len - p(start - 1).St, unit)
         End Function
