@@ -76,29 +76,25 @@ Module Other_Tools
         End If
     End Sub
 
+    ' Mails what the user types to support through the SMTP server named in App.config
     Sub SendBug()
         Dim bugText As String = InputBox("Please describe the bug you found:", "Send Bug")
         ' Cancel or an empty answer sends nothing
         If String.IsNullOrWhiteSpace(bugText) Then Exit Sub
 
-        Try
-            SendBugReport(bugText)
-            MsgBox("Thank you, your bug report has been sent.", vbInformation, "Send Bug")
-        Catch ex As Exception
-            MsgBox("The bug report could not be sent: " & ex.Message, vbExclamation, "Send Bug")
-        End Try
-    End Sub
-
-    ' Mails the report to support through the SMTP server named in App.config
-    Sub SendBugReport(bugText As String)
         Dim body As String = bugText & vbCrLf & vbCrLf &
             "E-mail: " & GlobalData.emailAddress & vbCrLf &
             "Licence group: " & GlobalData.groupClient & vbCrLf &
             "Version: " & GlobalData.VersionNow
 
-        Using mail As New MailMessage(SupportAddress, SupportAddress, "Bug report", body),
-              smtp As New SmtpClient(ConfigurationManager.AppSettings("SmtpHost"), CInt(ConfigurationManager.AppSettings("SmtpPort")))
-            smtp.Send(mail)
-        End Using
+        Try
+            Using mail As New MailMessage(SupportAddress, SupportAddress, "Bug report", body),
+                  smtp As New SmtpClient(ConfigurationManager.AppSettings("SmtpHost"), CInt(ConfigurationManager.AppSettings("SmtpPort")))
+                smtp.Send(mail)
+            End Using
+            MsgBox("Thank you, your bug report has been sent.", vbInformation, "Send Bug")
+        Catch ex As Exception
+            MsgBox("The bug report could not be sent: " & ex.Message, vbExclamation, "Send Bug")
+        End Try
     End Sub
 End Module

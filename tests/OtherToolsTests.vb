@@ -1,0 +1,63 @@
+Imports System.Configuration
+
+' Other_Tools jobs: Decompose Table on a stand-in table, Send Bug through the SMTP stand-in.
+Public Class OtherToolsTests
+    <Fact>
+    Public Sub DecomposedTable_PutsOneShapePerCellAtItsBounds_AndRemovesTheTable()
+        Dim slide = NewSlide()
+        Dim tbl = slide.Shapes.AddTable(2, 3, 50, 60, 300, 80)
+        For r = 1 To 2
+            For c = 1 To 3
+                With tbl.Table.Cell(r, c).Shape
+                    .TextFrame.TextRange.Text = "R" & r & "C" & c
+                    .Fill.ForeColor.RGB = RGB(r * 10, c * 10, 0)
+                End With
+            Next
+        Next
+        tbl.Table.Cell(2, 3).Shape.TextFrame.TextRange.Font.Bold = MsoTriState.msoTrue
+        tbl.Select()
+
+        Other_Tools.DecomposedTable()
+
+        Assert.Equal(6, slide.Shapes.Count)
+        Assert.DoesNotContain(slide.Shapes.Cast(Of Shape)(), Function(s) s.HasTable = MsoTriState.msoTrue)
+        For r = 1 To 2
+            For c = 1 To 3
+                Dim s = slide.Shapes(3 * (r - 1) + c)
+                Assert.Equal("R" & r & "C" & c, s.TextFrame.TextRange.Text)
+                Assert.Equal({50 + 100 * (c - 1), 60 + 40 * (r - 1), 100, 40}, {s.Left, s.Top, s.Width, s.Height}.Select(Function(v) CInt(Math.Round(v))))
+                Assert.Equal(RGB(r * 10, c * 10, 0), s.Fill.ForeColor.RGB)
+            Next
+        Next
+        Assert.Equal(MsoTriState.msoTrue, slide.Shapes(6).TextFrame.TextRange.Font.Bold)
+    End Sub
+
+    <Fact>
+    Public Sub DecomposedTable_WithoutATable_TellsTheUser()
+        Dim slide = NewSlide()
+        Box(slide, 10, 10, 50, 50).Select()
+        Dim said = Dialogs.Answering(Sub() Other_Tools.DecomposedTable())
+        Assert.Contains("Please select a table first.", Assert.Single(said))
+        Assert.Equal(1, slide.Shapes.Count)
+    End Sub
+
+    <Fact>
+    Public Sub SendBug_MailsWhatTheUserTypesToSupport()
+        Dim server As New SmtpServer(CInt(ConfigurationManager.AppSettings("SmtpPort")))
+        Try
+            emailAddress = "user@test.local"
+            groupClient = "Premium"
+            Dim said = Dialogs.Answering(Sub() Other_Tools.SendBug(), "The ribbon button does nothing")
+            Assert.Equal(2, said.Count)
+            Assert.Contains("Thank you, your bug report has been sent.", said(1))
+            Dim mail = Assert.Single(server.Messages)
+            Assert.Contains("RCPT TO:<info@addin-support.example>", mail)
+            Assert.Contains("The ribbon button does nothing", mail)
+            Assert.Contains("E-mail: user@test.local", mail)
+            Assert.Contains("Licence group: Premium", mail)
+            Assert.Contains("Version: " & VersionNow, mail)
+        Finally
+            server.Stop()
+        End Try
+    End Sub
+End Class
