@@ -51,6 +51,7 @@ Module Dialogs
             job()
         Finally
             done = True
+            watcher.Join() ' so it cannot answer the next job's dialogs
         End Try
         Return said
     End Function
