@@ -1,6 +1,5 @@
 Imports PowerPoint = Microsoft.Office.Interop.PowerPoint
 
-' One running PowerPoint and one set of open dialogs: the tests take turns.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ' A fresh stand-in presentation for a test, opened in the running PowerPoint that the add-in sees.
@@ -53,6 +52,7 @@ Module Dialogs
             job()
         Finally
             done = True
+            watcher.Join() ' so it cannot answer the next job's dialogs
         End Try
         Return said
     End Function
