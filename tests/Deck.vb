@@ -36,7 +36,6 @@ Module Dialogs
                 Dim n = 0
                 While Not done
                     Threading.Thread.Sleep(50)
-                    If done Then Exit While
                     For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
                         If known.Contains(f) Then Continue For
                         known.Add(f)
