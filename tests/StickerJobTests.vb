@@ -14,11 +14,13 @@ Public Class StickerJobTests
         Dim log = Path.Combine(dir, "opened")
         File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> '" & log & "'" & vbLf)
         Process.Start("chmod", "+x " & Path.Combine(dir, "xdg-open")).WaitForExit()
-        Environment.SetEnvironmentVariable("PATH", dir & ":" & Environment.GetEnvironmentVariable("PATH"))
+        Dim oldPath = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", dir & ":" & oldPath)
         InternalModule.SCGroupTracker()
         InternalModule.OctaTracker()
         InternalModule.SGPTTracker()
         InternalModule.NonsubTracker()
+        Environment.SetEnvironmentVariable("PATH", oldPath)
         Dim waited = 0
         While (Not File.Exists(log) OrElse File.ReadAllLines(log).Length < 4) AndAlso waited < 100
             Threading.Thread.Sleep(100) : waited += 1
