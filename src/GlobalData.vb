@@ -23,4 +23,6 @@ Module GlobalData
     Public spaceName As String = ConfigurationManager.AppSettings("spaceName")
     Public endpointUrl As String = ConfigurationManager.AppSettings("endpointUrl")
     Public OpenAIKey As String = ConfigurationManager.AppSettings("OpenAIKey")
+    Public smtpHost As String = ConfigurationManager.AppSettings("SmtpHost")
+    Public smtpPort As String = ConfigurationManager.AppSettings("SmtpPort")
 End Module

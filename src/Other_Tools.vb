@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Net.Mail
-Imports System.Configuration
 Imports Amazon.S3
 Imports Amazon.S3.Model
 
@@ -89,7 +88,7 @@ Module Other_Tools
 
         Try
             Using mail As New MailMessage(SupportAddress, SupportAddress, "Bug report", body),
-                  smtp As New SmtpClient(ConfigurationManager.AppSettings("SmtpHost"), CInt(ConfigurationManager.AppSettings("SmtpPort")))
+                  smtp As New SmtpClient(GlobalData.smtpHost, CInt(GlobalData.smtpPort))
                 smtp.Send(mail)
             End Using
             MsgBox("Thank you, your bug report has been sent.", vbInformation, "Send Bug")

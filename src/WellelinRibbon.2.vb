@@ -615,8 +615,11 @@ Partial Public Class WellelinRibbon
             MsgBox("Could not check for updates: " & ex.Message)
         End Try
 
-        ShortCutTimer.Interval = 100
-        ShortCutTimer.Start()
+        ' The shortcuts are tools too: they run only behind the licence.
+        If licensed Then
+            ShortCutTimer.Interval = 100
+            ShortCutTimer.Start()
+        End If
     End Sub
 
     ''' <summary>

@@ -1,5 +1,3 @@
-Imports System.Configuration
-
 ' Other_Tools jobs: Decompose Table on a stand-in table, Send Bug through the SMTP stand-in.
 Public Class OtherToolsTests
     <Fact>
@@ -43,7 +41,7 @@ Public Class OtherToolsTests
 
     <Fact>
     Public Sub SendBug_MailsWhatTheUserTypesToSupport()
-        Dim server As New SmtpServer(CInt(ConfigurationManager.AppSettings("SmtpPort")))
+        Dim server As New SmtpServer(CInt(GlobalData.smtpPort))
         Try
             emailAddress = "user@test.local"
             groupClient = "Premium"
