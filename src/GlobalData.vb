@@ -13,7 +13,7 @@ Module GlobalData
     Public appData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
     Public defaultFolder As String = IO.Path.Combine(appData, ConfigurationManager.AppSettings("DefaultFolder"))
     Public WellelinFolder As String = IO.Path.Combine(appData, ConfigurationManager.AppSettings("WellelinFolder"))
-    Public CustomTemplatePath As String = Nothing
+    Public CustomTemplatePath As String = IO.Path.Combine(appData, ConfigurationManager.AppSettings("CustomTemplatePath"))
 
     Public LicenseKey As String = ConfigurationManager.AppSettings("LicenseKey")
     Public connectionString As String = ConfigurationManager.AppSettings("ConnectionString")
