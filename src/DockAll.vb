@@ -296,7 +296,6 @@ Module DockAll
                     Dim itLeft = mSR(i).Left
                     If itLeft < prev Then
                         prev = itLeft
-                        width = mSR(i).Width
                     End If
                 Next
 
@@ -334,7 +333,6 @@ Module DockAll
                     Dim itLeft = mSR(i).Left
                     If itLeft > prev Then
                         prev = itLeft
-                        width = mSR(i).Width
                     End If
                 Next
 
@@ -370,7 +368,6 @@ Module DockAll
                     Dim shpTop = shp.Top
                     If shpTop < _top Then
                         _top = shpTop
-                        _height = shp.Height
                     End If
 
                 Next
@@ -386,7 +383,7 @@ Module DockAll
                 Next
 
                 mSR(mSR.Count).Height = _height
-                mSR(mSR.Count).Top = _top
+                mSR(mSR.Count).Top = prev - _height
             End If
 
         End If
@@ -409,7 +406,6 @@ Module DockAll
                     Dim shpTop = shp.Top
                     If shpTop > _top Then
                         _top = shpTop
-                        _height = shp.Height
                     End If
 
                 Next
@@ -422,7 +418,7 @@ Module DockAll
                 Next
 
                 mSR(mSR.Count).Height = _height
-                mSR(mSR.Count).Top = _top
+                mSR(mSR.Count).Top = prev - _height
             End If
 
         End If

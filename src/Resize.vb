@@ -225,6 +225,8 @@ Module Resize
 
             For Each ppSh As PowerPoint.Shape In pptShapeRange
                 If ppSh IsNot pptLast Then
+                    ' Cleared so that setting Height does not rescale the Width just set.
+                    ppSh.LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoFalse
                     ' For a quarter-turned shape both dimensions are swapped, so it matches the
                     ' reference as seen on the slide.
                     If (ppSh.Rotation = 90.0) Or (ppSh.Rotation = 270.0) Then

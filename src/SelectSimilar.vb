@@ -122,7 +122,7 @@ Module SelectSimilar
 
         ' go through all shapes and if the shape has the same font as the
         ' firstShape, then add the shape name to a list
-        If firstShape IsNot Nothing Then
+        If firstShape IsNot Nothing AndAlso firstShape.HasTextFrame Then
             ' get the  font name associated with the shape
             Dim shapeFontName As String = firstShape.TextFrame.TextRange.Font.Name
 

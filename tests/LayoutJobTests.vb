@@ -43,6 +43,31 @@ Public Class LayoutJobTests
         Assert.Equal(b, Geometry(sb))
     End Sub
 
+    ' The anchor (last selected) keeps its own place and size, whichever shapes lie beside it.
+    <Theory>
+    <InlineData("DockAll.DockStretch_Left")>
+    <InlineData("DockAll.DockStretch_Right")>
+    <InlineData("DockAll.DockStretch_Top")>
+    <InlineData("DockAll.DockStretch_Bottom")>
+    Public Sub DockStretch_LeavesTheAnchorAsItWas(job As String)
+        Dim slide = NewSlide()
+        Dim anchor = Box(slide, 100, 100, 80, 40)
+        slide.Shapes.Range({Box(slide, 20, 20, 40, 30).Name, Box(slide, 250, 300, 60, 60).Name, anchor.Name}).Select()
+        Run(job)
+        Assert.Equal("100,100,80,40", Geometry(anchor))
+    End Sub
+
+    ' A shape with a locked aspect ratio, as a picture has, still takes both of the reference's sizes.
+    <Fact>
+    Public Sub SameSize_AlsoFitsALockedShape()
+        Dim slide = NewSlide()
+        Dim locked = Box(slide, 100, 50, 80, 40), reference = Box(slide, 300, 200, 60, 60)
+        locked.LockAspectRatio = MsoTriState.msoTrue
+        slide.Shapes.Range({locked.Name, reference.Name}).Select()
+        Resize.Same_Size()
+        Assert.Equal("100,50,60,60", Geometry(locked))
+    End Sub
+
     ' Edges are found from the shapes themselves, also where all of them lie left of or above the slide.
     <Theory>
     <InlineData("Resize.Resize_Left", "-200,-100,50,40", "-200,-90,150,50")>
@@ -90,6 +115,17 @@ Public Class LayoutJobTests
         Run(job)
         Dim selected = Globals.ThisAddIn.Application.ActiveWindow.Selection.ShapeRange.Cast(Of Shape)().Select(Function(s) s.Name)
         Assert.Equal({ref.Name, twin.Name}, selected.OrderBy(Function(n) n <> ref.Name).ToArray())
+    End Sub
+
+    ' A reference without a text frame has no font to match: the selection stays as it was.
+    <Fact>
+    Public Sub SimilarFontStyle_LeavesALineSelected()
+        Dim slide = NewSlide()
+        Box(slide, 10, 10, 80, 40)
+        Dim line = slide.Shapes.AddLine(0, 0, 100, 100)
+        line.Select()
+        SelectSimilar.Similar_FontStyle()
+        Assert.Same(line, Globals.ThisAddIn.Application.ActiveWindow.Selection.ShapeRange(1))
     End Sub
 
     <Fact>

@@ -418,6 +418,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
                 ElseIf IsConnector OrElse Kind = MsoShapeType.msoLine Then
                     SetEnds(Ends(0), Ends(1), If(Ends(2) >= Ends(0), Ends(0) + value, Ends(0) - value), Ends(3))
                 Else
+                    If LockAspectRatio = MsoTriState.msoTrue AndAlso W > 0 Then H *= value / W
                     W = value
                 End If
             End Set
@@ -444,6 +445,7 @@ Namespace Microsoft.Office.Interop.PowerPoint
                 ElseIf IsConnector OrElse Kind = MsoShapeType.msoLine Then
                     SetEnds(Ends(0), Ends(1), Ends(2), If(Ends(3) >= Ends(1), Ends(1) + value, Ends(1) - value))
                 Else
+                    If LockAspectRatio = MsoTriState.msoTrue AndAlso H > 0 Then W *= value / H
                     H = value
                 End If
             End Set
