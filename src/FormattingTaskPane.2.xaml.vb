@@ -20,6 +20,7 @@ Partial Public Class FormattingTaskPane
             Start.Visibility = Visibility.Collapsed
             BrandPassCheckedPanel.Visibility = Visibility.Collapsed
             AllIssueContainers.Clear()
+            checkboxActions.Clear()
             BtnFixAll.Visibility = Visibility.Visible
             BtnFixAllGeneral.Visibility = Visibility.Collapsed
 
@@ -178,8 +179,9 @@ Partial Public Class FormattingTaskPane
 
                     If sh Is Nothing Then Continue For
 
-                    ' Any exception in here ends the checks for this shape only. Issues already
-                    ' added for it stay in the panel, and the loop moves on to the next shape.
+                    ' Any exception in here ends the checks for this shape only, with a message.
+                    ' Issues already added for it stay in the panel, and the loop moves on to the
+                    ' next shape.
                     Try
                         If sh.Type = MsoShapeType.msoPlaceholder Then
 
@@ -640,6 +642,7 @@ Partial Public Class FormattingTaskPane
                         'END OF COLOR RULE GLOBALLY.
 
                     Catch ex As Exception
+                        MsgBox("Error checking a shape on " & slideLabel.Text & ": " & ex.Message)
                     End Try
                 Next
                 ' End of look at all the shapes ******************************************************************

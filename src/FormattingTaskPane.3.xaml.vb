@@ -26,14 +26,13 @@ Partial Public Class FormattingTaskPane
                     ' Remove the checkbox from the UI
                     Dim parentPanel = TryCast(checkbox.Parent, Panel)
                     If parentPanel IsNot Nothing Then
+                        Dim comboIndex = parentPanel.Children.IndexOf(checkbox)
                         parentPanel.Children.Remove(checkbox)
 
-                        ' Remove associated color boxes (ComboBoxes)
-                        For Each combo In parentPanel.Children.OfType(Of ComboBox)().ToList()
-                            ' This removes every ComboBox in the panel, not just one paired with
-                            ' this checkbox.
-                            parentPanel.Children.Remove(combo)
-                        Next
+                        ' Remove the associated color box (ComboBox), the one right after this checkbox
+                        If comboIndex < parentPanel.Children.Count AndAlso TypeOf parentPanel.Children(comboIndex) Is ComboBox Then
+                            parentPanel.Children.RemoveAt(comboIndex)
+                        End If
                         ' Only panels recorded here are considered by the group cleanup below.
                         parentsWithRemovedColorBoxes.Add(parentPanel)
                     End If
@@ -48,10 +47,10 @@ Partial Public Class FormattingTaskPane
                 Dim groupPanel = TryCast(groupBorder.Child, StackPanel)
                 If groupPanel Is Nothing Then Continue For
 
-                ' Drop a group when a touched child panel has no checkboxes left.
+                ' Drop a group with a touched child panel once the group has no checkboxes left.
                 Dim removeBorder As Boolean = groupPanel.Children.OfType(Of StackPanel)().Any(
                 Function(p) parentsWithRemovedColorBoxes.Contains(p) AndAlso
-                            Not p.Children.OfType(Of CheckBox)().Any()
+                            Not FindVisualChildren(Of CheckBox)(groupPanel).Any()
             )
                 ' The group's own panel may be the checkbox parent.
                 removeBorder = removeBorder OrElse
@@ -69,12 +68,8 @@ Partial Public Class FormattingTaskPane
                 If actPanel Is Nothing Then Continue For
 
                 ' This checks every border in the results, not only those touched here. A border
-                ' with no ColorFixPanel-tagged child also counts as empty and is removed, even if
-                ' it holds checkboxes elsewhere.
-                Dim emptyBorder = Not actPanel.Children.OfType(Of StackPanel)().
-                                    Where(Function(panel) panel.Tag IsNot Nothing AndAlso panel.Tag.ToString() = "ColorFixPanel").
-                                    SelectMany(Function(panel) panel.Children.OfType(Of CheckBox)).
-                                    Any()
+                ' counts as empty only when no checkbox is left anywhere in it.
+                Dim emptyBorder = Not FindVisualChildren(Of CheckBox)(actPanel).Any()
                 If emptyBorder Then
                     ResultPanel.Children.Remove(actBorder)
                     AllGroupBordersByGeneral.Remove(actBorder)

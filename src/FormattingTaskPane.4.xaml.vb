@@ -115,7 +115,7 @@ Partial Public Class FormattingTaskPane
 
         ' Header title
         Dim titleBlock As New TextBlock() With {
-            .Text = "Colors",
+            .Text = title,
             .FontWeight = FontWeights.Bold,
             .FontSize = 12
         }

@@ -261,10 +261,12 @@ Partial Public Class FormattingTaskPane
                     currentLevel = levelStack.Count
                 ElseIf indent < levelStack.Peek() - 1 Then
                     ' The first indent is never popped, so the level never drops below 1. An
-                    ' indent between two stacked values is not pushed after popping.
+                    ' indent between two stacked values is pushed after popping, so 0, 36, 72, 50
+                    ' gives 50 level 3, as for a later 50.
                     While levelStack.Count > 1 AndAlso indent < levelStack.Peek() - 1
                         levelStack.Pop()
                     End While
+                    If indent > levelStack.Peek() + 1 Then levelStack.Push(indent)
                     currentLevel = levelStack.Count
                 End If
 

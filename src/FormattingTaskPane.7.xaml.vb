@@ -110,10 +110,11 @@ Partial Public Class FormattingTaskPane
         For Each cb In AllCheckboxActionsByGeneral.Keys.Where(Function(c) c.IsChecked.GetValueOrDefault() AndAlso groupBorder.IsAncestorOf(c)).ToList()
             AllCheckboxActionsByGeneral(cb).Invoke()
             Dim parentPanel = CType(cb.Parent, Panel)
+            Dim comboIndex = parentPanel.Children.IndexOf(cb)
             parentPanel.Children.Remove(cb)
-            For Each combo In parentPanel.Children.OfType(Of ComboBox)().ToList()
-                parentPanel.Children.Remove(combo)
-            Next
+            If comboIndex < parentPanel.Children.Count AndAlso TypeOf parentPanel.Children(comboIndex) Is ComboBox Then
+                parentPanel.Children.RemoveAt(comboIndex)
+            End If
             AllCheckboxActionsByGeneral.Remove(cb)
         Next
         If Not FindVisualChildren(Of CheckBox)(groupBorder).Any() Then

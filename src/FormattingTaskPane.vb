@@ -236,6 +236,8 @@ Partial Public Class FormattingTaskPane
 
             ' 2. SECOND: Remove them from their parent panels
             For Each cb In allCheckedCheckboxes
+                ' Its fix has run, so a later Fix All must not run it again.
+                checkboxActions.Remove(cb)
                 ' A box whose parent is not a StackPanel has its fix run but stays on screen.
                 Dim panel = TryCast(cb.Parent, StackPanel)
                 If panel IsNot Nothing Then
@@ -292,9 +294,9 @@ Partial Public Class FormattingTaskPane
         ' Remove them from the StackPanel and the dictionary
         For Each cb In checkedCheckboxes
             issuePanel.Children.Remove(cb)
-            ' These boxes leave AllCheckboxActions only. Any entries they have in checkboxActions
-            ' stay.
+            ' These boxes leave checkboxActions too, so Fix All does not run them again.
             AllCheckboxActions.Remove(cb)
+            checkboxActions.Remove(cb)
         Next
 
         ' After fixing, check if the panel is empty
