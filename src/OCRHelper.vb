@@ -52,7 +52,7 @@ Module OCRHelper
     End Sub
 
     Private Function SharpenImage(bmp As Bitmap) As Bitmap
-        Dim result As New Bitmap(bmp.Width, bmp.Height)
+        Dim result As New Bitmap(bmp.Width, bmp.Height, PixelFormat.Format24bppRgb)
 
         Dim kernel As Double(,) = New Double(,) {
         {0, -1, 0},

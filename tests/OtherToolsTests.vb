@@ -1,4 +1,4 @@
-' Other_Tools jobs: Decompose Table on a stand-in table, Send Bug through the SMTP stand-in.
+' Other_Tools jobs: Decompose Table on a stand-in table, Send Bug through the SMTP stand-in; the OCR image clean-up.
 Public Class OtherToolsTests
     <Fact>
     Public Sub DecomposedTable_PutsOneShapePerCellAtItsBounds_AndRemovesTheTable()
@@ -57,5 +57,21 @@ Public Class OtherToolsTests
         Finally
             server.Stop()
         End Try
+    End Sub
+
+    ' Dark text on a light ground comes out as black on white, pixel for pixel.
+    <Fact>
+    Public Sub PreprocessForOcr_GivesBlackTextOnWhite()
+        Using img As New Drawing.Bitmap(40, 40)
+            Using g = Drawing.Graphics.FromImage(img)
+                g.Clear(Drawing.Color.FromArgb(230, 230, 230))
+                g.FillRectangle(Drawing.Brushes.DarkBlue, 10, 10, 20, 20)
+            End Using
+            Using result = OCRHelper.PreprocessForOcr(img)
+                Assert.Equal(Drawing.Color.White.ToArgb(), result.GetPixel(5, 5).ToArgb())
+                Assert.Equal(Drawing.Color.Black.ToArgb(), result.GetPixel(20, 20).ToArgb())
+                Assert.Equal(Drawing.Color.White.ToArgb(), result.GetPixel(34, 20).ToArgb())
+            End Using
+        End Using
     End Sub
 End Class
