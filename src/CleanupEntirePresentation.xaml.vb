@@ -251,25 +251,15 @@ Public Class CleanupEntirePresentation
 
             If pres IsNot Nothing Then
                 For Each currentSlide As Microsoft.Office.Interop.PowerPoint.Slide In pres.Slides
-                    For Each currentShape As Microsoft.Office.Interop.PowerPoint.Shape In currentSlide.Shapes
-                        ' Only shapes directly in Slide.Shapes that have a text frame containing
-                        ' text are changed. Shapes inside groups are not visited.
-                        If currentShape.HasTextFrame = MsoTriState.msoTrue Then
-                            If currentShape.TextFrame.HasText = MsoTriState.msoTrue Then
-                                Dim shapeText As TextRange = currentShape.TextFrame.TextRange
-
-                                Dim fullText As String = shapeText.Text
-
-                                shapeText.Text = fullText ' Reassign the text to reset formatting
-                                ' All text in the shape becomes black, RGB(0,0,0), whatever its
-                                ' earlier colour.
-                                shapeText.Font.Color.RGB = RGB(0, 0, 0) ' Set font color to black
-                            End If
-                        End If
-                    Next currentShape
+                    ' Only ink shapes directly in Slide.Shapes (type 22 msoInk, 23 msoInkComment)
+                    ' are deleted, from the last index down because the collection shrinks.
+                    ' Shapes inside groups are not visited.
+                    For i As Integer = currentSlide.Shapes.Count To 1 Step -1
+                        If currentSlide.Shapes(i).Type = 22 OrElse currentSlide.Shapes(i).Type = 23 Then currentSlide.Shapes(i).Delete()
+                    Next i
                 Next currentSlide
 
-                MsgBox("Text highlight color has been removed.", MsgBoxStyle.Information)
+                MsgBox("All ink has been removed from the presentation.", MsgBoxStyle.Information)
             Else
                 MsgBox("No active presentation found.", MsgBoxStyle.Exclamation)
             End If
@@ -281,44 +271,39 @@ Public Class CleanupEntirePresentation
 
     Public Sub DeleteUnusedLayout()
 
-        Dim app As Microsoft.Office.Interop.PowerPoint.Application = Globals.ThisAddIn.Application
-        Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
-
-        If pres Is Nothing Then
-            MsgBox("No active presentation found!", MsgBoxStyle.Exclamation)
-            Exit Sub
-        End If
-
-        Dim removedCount As Integer = 0
-
         Try
+            Dim app As Microsoft.Office.Interop.PowerPoint.Application = Globals.ThisAddIn.Application
+            Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
+
+            If pres Is Nothing Then
+                MsgBox("No active presentation found!", MsgBoxStyle.Exclamation)
+                Exit Sub
+            End If
+
+            Dim removedCount As Integer = 0
+
             For Each currentDesign As Microsoft.Office.Interop.PowerPoint.Design In pres.Designs
-                ' These collections are created fresh for each design, so duplicates are detected
-                ' only within one slide master, never across masters. For each clean name, the
-                ' first layout in collection order is kept.
-                Dim uniqueLayouts As New Dictionary(Of String, CustomLayout)
                 Dim layoutsToDelete As New List(Of CustomLayout)
 
                 ' Loop through each layout in the slide master
                 For Each layout As CustomLayout In currentDesign.SlideMaster.CustomLayouts
-                    ' Remove number prefixes like "14_", "15_" for duplicate detection
-                    Dim cleanName As String = GetCleanLayoutName(layout.Name)
+                    ' A layout is in use when a slide of this design is based on it
+                    Dim isUsed As Boolean = False
+                    For Each currentSlide As Microsoft.Office.Interop.PowerPoint.Slide In pres.Slides
+                        If currentSlide.Design.Name = currentDesign.Name AndAlso currentSlide.CustomLayout.Name = layout.Name Then isUsed = True
+                    Next currentSlide
 
-                    If uniqueLayouts.ContainsKey(cleanName) Then
-                        layoutsToDelete.Add(layout) ' Duplicate found, mark for deletion
-                    Else
-                        uniqueLayouts(cleanName) = layout
-                    End If
+                    If Not isUsed Then layoutsToDelete.Add(layout) ' Unused, mark for deletion
                 Next
 
-                ' Delete duplicate layouts
+                ' Delete unused layouts
                 For i As Integer = layoutsToDelete.Count - 1 To 0 Step -1
                     layoutsToDelete(i).Delete()
                     removedCount += 1
                 Next
             Next
 
-            MsgBox($"Deleted {removedCount} duplicated slide layouts.", MsgBoxStyle.Information)
+            MsgBox($"Deleted {removedCount} unused slide layouts.", MsgBoxStyle.Information)
 
         Catch ex As Exception
             MsgBox("Error: " & ex.Message, MsgBoxStyle.Critical)
@@ -330,48 +315,43 @@ Public Class CleanupEntirePresentation
     Private Function GetCleanLayoutName(layoutName As String) As String
         ' A leading "digits_" prefix is stripped, so "14_Blank" becomes "Blank", while "Blank" and
         ' "14_" stay as they are because .+ needs at least one character. The result is trimmed
-        ' either way. The dictionary comparison is case-sensitive, so "blank" and "Blank" count as
-        ' different names.
+        ' either way.
         Dim nameMatch As Match = Regex.Match(layoutName, "^\d+_(.+)")
         Return If(nameMatch.Success, nameMatch.Groups(1).Value.Trim(), layoutName.Trim())
     End Function
 
     Public Sub DeleteDuplicatedMasters()
-        Dim app As Microsoft.Office.Interop.PowerPoint.Application = Globals.ThisAddIn.Application
-        Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
-
-        If pres Is Nothing Then
-            MsgBox("No active presentation found!", MsgBoxStyle.Exclamation)
-            Exit Sub
-        End If
-
-        Dim removedCount As Integer = 0
-
         Try
-            ' A single dictionary spans all designs. For each clean name, the first design in
-            ' pres.Designs is kept and every later one is deleted.
-            Dim uniqueMasters As New Dictionary(Of String, Microsoft.Office.Interop.PowerPoint.Design)
+            Dim app As Microsoft.Office.Interop.PowerPoint.Application = Globals.ThisAddIn.Application
+            Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
+
+            If pres Is Nothing Then
+                MsgBox("No active presentation found!", MsgBoxStyle.Exclamation)
+                Exit Sub
+            End If
+
+            Dim removedCount As Integer = 0
+
             Dim mastersToDelete As New List(Of Microsoft.Office.Interop.PowerPoint.Design)
 
             ' Loop through each design (Slide Master) in the presentation
             For Each currentDesign As Microsoft.Office.Interop.PowerPoint.Design In pres.Designs
-                ' Remove number prefixes for duplicate detection
-                Dim cleanName As String = GetCleanMasterName(currentDesign.Name)
+                ' A design is in use when any slide is based on it
+                Dim isUsed As Boolean = False
+                For Each currentSlide As Microsoft.Office.Interop.PowerPoint.Slide In pres.Slides
+                    If currentSlide.Design.Name = currentDesign.Name Then isUsed = True
+                Next currentSlide
 
-                If uniqueMasters.ContainsKey(cleanName) Then
-                    mastersToDelete.Add(currentDesign) ' Duplicate found, mark for deletion
-                Else
-                    uniqueMasters(cleanName) = currentDesign
-                End If
+                If Not isUsed Then mastersToDelete.Add(currentDesign) ' Unused, mark for deletion
             Next
 
-            ' Delete duplicate slide masters
+            ' Delete unused slide masters
             For i As Integer = mastersToDelete.Count - 1 To 0 Step -1
                 mastersToDelete(i).Delete()
                 removedCount += 1
             Next
 
-            MsgBox($"Deleted {removedCount} duplicated master slides.", MsgBoxStyle.Information)
+            MsgBox($"Deleted {removedCount} unused master slides.", MsgBoxStyle.Information)
 
         Catch ex As Exception
             MsgBox("Error: " & ex.Message, MsgBoxStyle.Critical)
@@ -386,21 +366,19 @@ Public Class CleanupEntirePresentation
     End Function
 
     Public Sub InvisibleToVisible()
-        Dim app As Microsoft.Office.Interop.PowerPoint.Application = Globals.ThisAddIn.Application
-        Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
-
-        If pres Is Nothing Then
-            MsgBox("No active presentation found!", MsgBoxStyle.Exclamation)
-            Exit Sub
-        End If
-
         Try
+            Dim app As Microsoft.Office.Interop.PowerPoint.Application = Globals.ThisAddIn.Application
+            Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
+
+            If pres Is Nothing Then
+                MsgBox("No active presentation found!", MsgBoxStyle.Exclamation)
+                Exit Sub
+            End If
+
             ' Check if any shape in the entire presentation is invisible
             Dim hasInvisibleShapes As Boolean = False
             ' This pass only detects; it changes nothing. One hidden shape anywhere makes the next
-            ' pass show every shape. If no shape is hidden, the next pass hides every shape. For
-            ' example, 1 hidden shape among 50 makes all 50 visible, while 0 hidden makes all 50
-            ' hidden.
+            ' pass show every shape. If no shape is hidden, the next pass changes nothing.
             For Each currentSlide As Microsoft.Office.Interop.PowerPoint.Slide In pres.Slides
                 For Each currentShape As Microsoft.Office.Interop.PowerPoint.Shape In currentSlide.Shapes
                     If currentShape.Visible = Microsoft.Office.Core.MsoTriState.msoFalse Then
@@ -413,18 +391,16 @@ Public Class CleanupEntirePresentation
                 If hasInvisibleShapes Then Exit For ' Exit outer loop if found
             Next currentSlide
 
-            ' If any shape is invisible, make all visible. Otherwise, make all invisible.
+            ' If any shape is invisible, make all visible.
             For Each currentSlide As Microsoft.Office.Interop.PowerPoint.Slide In pres.Slides
                 For Each currentShape As Microsoft.Office.Interop.PowerPoint.Shape In currentSlide.Shapes
                     If hasInvisibleShapes Then
                         currentShape.Visible = Microsoft.Office.Core.MsoTriState.msoTrue
-                    Else
-                        currentShape.Visible = Microsoft.Office.Core.MsoTriState.msoFalse
                     End If
                 Next currentShape
             Next currentSlide
 
-            MsgBox("Toggled visibility of all objects!", MsgBoxStyle.Information)
+            MsgBox("All hidden objects are now visible!", MsgBoxStyle.Information)
 
         Catch ex As Exception
             MsgBox("Error: " & ex.Message, MsgBoxStyle.Critical)
@@ -432,29 +408,34 @@ Public Class CleanupEntirePresentation
     End Sub
 
     Public Sub EnsureSlideNumbers()
-        Dim app As Microsoft.Office.Interop.PowerPoint.Application = Globals.ThisAddIn.Application
-        Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
+        Try
+            Dim app As Microsoft.Office.Interop.PowerPoint.Application = Globals.ThisAddIn.Application
+            Dim pres As Microsoft.Office.Interop.PowerPoint.Presentation = app.ActivePresentation
 
-        If pres Is Nothing Then
-            MsgBox("No active presentation found.", MsgBoxStyle.Exclamation)
-            Exit Sub
-        End If
-
-        ' Turn slide numbers on for the Slide Master
-        With pres.SlideMaster.HeadersFooters
-            ' The master is set first, and each slide is then checked, because individual slides
-            ' can keep their own hidden slide-number setting.
-            .SlideNumber.Visible = MsoTriState.msoTrue
-        End With
-
-        ' Ensure all slides follow the rule
-        For Each currentSlide As Microsoft.Office.Interop.PowerPoint.Slide In pres.Slides
-            ' Show slide number where it is hidden
-            If currentSlide.HeadersFooters.SlideNumber.Visible = MsoTriState.msoFalse Then
-                currentSlide.HeadersFooters.SlideNumber.Visible = MsoTriState.msoTrue
+            If pres Is Nothing Then
+                MsgBox("No active presentation found.", MsgBoxStyle.Exclamation)
+                Exit Sub
             End If
-        Next currentSlide
-        MsgBox("Done Reset slide number", MsgBoxStyle.Information)
+
+            ' Turn slide numbers on for the Slide Master
+            With pres.SlideMaster.HeadersFooters
+                ' The master is set first, and each slide is then checked, because individual slides
+                ' can keep their own hidden slide-number setting.
+                .SlideNumber.Visible = MsoTriState.msoTrue
+            End With
+
+            ' Ensure all slides follow the rule
+            For Each currentSlide As Microsoft.Office.Interop.PowerPoint.Slide In pres.Slides
+                ' Show slide number where it is hidden
+                If currentSlide.HeadersFooters.SlideNumber.Visible = MsoTriState.msoFalse Then
+                    currentSlide.HeadersFooters.SlideNumber.Visible = MsoTriState.msoTrue
+                End If
+            Next currentSlide
+            MsgBox("Done Reset slide number", MsgBoxStyle.Information)
+
+        Catch ex As Exception
+            MsgBox("Error: " & ex.Message, MsgBoxStyle.Critical)
+        End Try
     End Sub
 
 End Class

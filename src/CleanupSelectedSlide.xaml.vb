@@ -259,21 +259,14 @@ Public Class CleanupSelectedSlide
                 If pptApp.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionShapes Then
                     Dim selectedShapes As Selection
                     selectedShapes = pptApp.ActiveWindow.Selection
-                    For Each selectedShape As Shape In selectedShapes.ShapeRange
-                        ' Shapes with no text frame or with empty text are skipped.
-                        If selectedShape.HasTextFrame = MsoTriState.msoTrue Then
-                            If selectedShape.TextFrame.HasText = MsoTriState.msoTrue Then
-                                With selectedShape.TextFrame.TextRange
-
-                                    .Text = .Text
-
-                                End With
-                            End If
-                        End If
-                    Next
-                    MsgBox("Text highlight color has been removed from the selected shape(s).", vbInformation)
+                    ' Only selected ink shapes (type 22 msoInk, 23 msoInkComment) are deleted, from
+                    ' the last index down so each delete leaves the earlier indices in place.
+                    For i As Integer = selectedShapes.ShapeRange.Count To 1 Step -1
+                        If selectedShapes.ShapeRange(i).Type = 22 OrElse selectedShapes.ShapeRange(i).Type = 23 Then selectedShapes.ShapeRange(i).Delete()
+                    Next i
+                    MsgBox("Ink has been removed from the selected shape(s).", vbInformation)
                 Else
-                    MsgBox("Please select at least one shape with text.", vbExclamation)
+                    MsgBox("Please select the ink to remove.", vbExclamation)
                 End If
             Else
                 MsgBox("No active presentation found.", vbExclamation)
@@ -283,13 +276,13 @@ Public Class CleanupSelectedSlide
         End Try
     End Sub
     Public Sub InvisibleToVisible()
-        Dim pptApp As Application = Globals.ThisAddIn.Application
-        Dim activePres As Presentation = pptApp.ActivePresentation
-        If activePres Is Nothing Then
-            MsgBox("No active presentation found!", vbExclamation)
-            Exit Sub
-        End If
         Try
+            Dim pptApp As Application = Globals.ThisAddIn.Application
+            Dim activePres As Presentation = pptApp.ActivePresentation
+            If activePres Is Nothing Then
+                MsgBox("No active presentation found!", vbExclamation)
+                Exit Sub
+            End If
             Dim hasInvisibleObjects As Boolean = False
             Dim currentSlide As Slide = Nothing
             If pptApp.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionSlides Then
@@ -306,16 +299,14 @@ Public Class CleanupSelectedSlide
                 End If
             Next
 
-            ' If one of three shapes is hidden, all three become visible. If none are hidden, all
-            ' three become hidden.
+            ' If one of three shapes is hidden, all three become visible. If none are hidden,
+            ' nothing changes.
             For Each shp As Shape In currentSlide.Shapes
                 If hasInvisibleObjects Then
                     shp.Visible = MsoTriState.msoTrue
-                Else
-                    shp.Visible = MsoTriState.msoFalse
                 End If
             Next
-            MsgBox("Toggled visibility of all objects on the selected slide!", vbInformation)
+            MsgBox("All hidden objects on the selected slide are now visible!", vbInformation)
         Catch ex As Exception
             MsgBox("Error: " & ex.Message, vbCritical)
         End Try
@@ -324,23 +315,27 @@ Public Class CleanupSelectedSlide
     ''' Acts on the whole deck and does not check the selection.
     ''' </summary>
     Public Sub EnsureSlideNumbers()
-        Dim pptApp As Application = Globals.ThisAddIn.Application
-        Dim activePres As Presentation = pptApp.ActivePresentation
-        If activePres Is Nothing Then
-            MsgBox("No active presentation found.", vbExclamation)
-            Exit Sub
-        End If
-        ' Set on the master first so layouts and slides that inherit from it show numbers.
-        With activePres.SlideMaster.HeadersFooters
-            .SlideNumber.Visible = MsoTriState.msoTrue
-        End With
-        For Each sld As Slide In activePres.Slides
-            ' Slides that override the master are switched on one by one. Slides already showing
-            ' numbers are left alone.
-            If sld.HeadersFooters.SlideNumber.Visible = MsoTriState.msoFalse Then
-                sld.HeadersFooters.SlideNumber.Visible = MsoTriState.msoTrue
+        Try
+            Dim pptApp As Application = Globals.ThisAddIn.Application
+            Dim activePres As Presentation = pptApp.ActivePresentation
+            If activePres Is Nothing Then
+                MsgBox("No active presentation found.", vbExclamation)
+                Exit Sub
             End If
-        Next
-        MsgBox("Done Reset slide number", vbInformation)
+            ' Set on the master first so layouts and slides that inherit from it show numbers.
+            With activePres.SlideMaster.HeadersFooters
+                .SlideNumber.Visible = MsoTriState.msoTrue
+            End With
+            For Each sld As Slide In activePres.Slides
+                ' Slides that override the master are switched on one by one. Slides already showing
+                ' numbers are left alone.
+                If sld.HeadersFooters.SlideNumber.Visible = MsoTriState.msoFalse Then
+                    sld.HeadersFooters.SlideNumber.Visible = MsoTriState.msoTrue
+                End If
+            Next
+            MsgBox("Done Reset slide number", vbInformation)
+        Catch ex As Exception
+            MsgBox("Error: " & ex.Message, vbCritical)
+        End Try
     End Sub
 End Class

@@ -182,7 +182,8 @@ Public Class MapHeatMap_Generator
             Dim app = Globals.ThisAddIn.Application
             Dim sel As Microsoft.Office.Interop.PowerPoint.Selection = app.ActiveWindow.Selection
 
-            If sel Is Nothing OrElse sel.ShapeRange Is Nothing OrElse sel.ShapeRange.Count = 0 Then
+            ' ShapeRange throws when nothing or only slides are selected, so those are checked first.
+            If sel Is Nothing OrElse sel.Type = Microsoft.Office.Interop.PowerPoint.PpSelectionType.ppSelectionNone OrElse sel.Type = Microsoft.Office.Interop.PowerPoint.PpSelectionType.ppSelectionSlides OrElse sel.ShapeRange Is Nothing OrElse sel.ShapeRange.Count = 0 Then
                 MsgBox("Please select a table with 2 columns first.", vbExclamation)
                 Return
             End If
@@ -445,7 +446,7 @@ Public Class MapHeatMap_Generator
         Try
             ' ----- Make sure a 2-column table is selected -----
             Dim sel As Microsoft.Office.Interop.PowerPoint.Selection = app.ActiveWindow.Selection
-            If sel Is Nothing OrElse sel.ShapeRange Is Nothing OrElse sel.ShapeRange.Count = 0 Then
+            If sel Is Nothing OrElse sel.Type = Microsoft.Office.Interop.PowerPoint.PpSelectionType.ppSelectionNone OrElse sel.Type = Microsoft.Office.Interop.PowerPoint.PpSelectionType.ppSelectionSlides OrElse sel.ShapeRange Is Nothing OrElse sel.ShapeRange.Count = 0 Then
                 MsgBox("Please select a table first before inserting a map.", vbExclamation)
                 Return False
             End If
@@ -481,8 +482,7 @@ Public Class MapHeatMap_Generator
                         .Key = mapKey
                     }
                     ' A 404 returns False with only a Debug line. Any other S3 error is rethrown
-                    ' into the outer Catch, which also returns False without a message box, so the
-                    ' user only sees ApplyHeatMapToMap's "could not find" message.
+                    ' into the outer Catch, which shows it and returns False.
                     Await s3Client.GetObjectMetadataAsync(metaRequest)
                     fileExists = True
                 Catch s3Ex As AmazonS3Exception
@@ -571,7 +571,7 @@ Public Class MapHeatMap_Generator
             End Try
 
         Catch ex As Exception
-            Debug.WriteLine("Error downloading or inserting map: " & ex.ToString())
+            MsgBox("Error downloading or inserting map: " & ex.Message, vbCritical)
             Return False
         Finally
             If File.Exists(tempFile) Then File.Delete(tempFile)

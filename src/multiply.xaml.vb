@@ -15,7 +15,8 @@ Public Class Multiply
     ''' The window has no title bar, so dragging its border moves it.
     ''' </summary>
     Private Sub Grid_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-        Me.DragMove()
+        ' DragMove throws unless the left button is down.
+        If e.LeftButton = Input.MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
     Private Sub BtnOK_Click(sender As Object, e As RoutedEventArgs) Handles BtnOK.Click
@@ -66,6 +67,9 @@ Public Class Multiply
                             newShape.Top = newTop
                         Next
                     Next
+                ElseIf DivideShape.IsChecked AndAlso (rows < 1 OrElse columns < 1) Then
+                    ' Dividing by zero rows or columns would make no copies yet hide the original.
+                    MsgBox("Please enter at least 1 row and 1 column to divide the shape.", MsgBoxStyle.Information, "Information")
                 ElseIf DivideShape.IsChecked Then
                     ' Divide Shape: Resize the original shape
                     Dim originalWidth As Single = selectedShape.Width

@@ -19,9 +19,9 @@ Public Class SetMargin
     End Sub
 
     Private Sub Grid_MouseDown(ByVal sender As Object, ByVal e As MouseButtonEventArgs)
-        ' The window has no title bar (WindowStyle None), so pressing the mouse on the grid is the
-        ' only way to move it.
-        Me.DragMove() ' Allows window to be dragged by clicking on it
+        ' The window has no title bar (WindowStyle None), so pressing the left button on the grid
+        ' is the only way to move it. DragMove throws for any other button.
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove() ' Allows window to be dragged by clicking on it
     End Sub
 
     Private Sub AllIncrease_Click(sender As Object, e As RoutedEventArgs)
@@ -178,7 +178,8 @@ Public Class SetMargin
         ' Set text margins in Slide Master view
         If viewType = PpViewType.ppViewSlideMaster Then
             Dim slideMaster As Master = Application.ActivePresentation.SlideMaster
-            Dim selectedShapesInMaster = Application.ActiveWindow.Selection.ShapeRange
+            ' ShapeRange throws when nothing or only slides are selected, so that case gives Nothing.
+            Dim selectedShapesInMaster = If(Application.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionNone OrElse Application.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionSlides, Nothing, Application.ActiveWindow.Selection.ShapeRange)
             If selectedShapesInMaster IsNot Nothing AndAlso selectedShapesInMaster.Count > 0 Then
                 For Each shp As Shape In selectedShapesInMaster
                     ' Check if the shape is a table
@@ -222,8 +223,9 @@ Public Class SetMargin
             ' Normal view needs an active slide. Slide-master view skips this check and works only
             ' from the selection.
             If slide IsNot Nothing Then
-                ' Use ShapeRange to get selected shapes
-                Dim selectedShapes = Application.ActiveWindow.Selection.ShapeRange
+                ' Use ShapeRange to get selected shapes; it throws when nothing or only slides are
+                ' selected, so that case gives Nothing.
+                Dim selectedShapes = If(Application.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionNone OrElse Application.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionSlides, Nothing, Application.ActiveWindow.Selection.ShapeRange)
 
                 If selectedShapes IsNot Nothing AndAlso selectedShapes.Count > 0 Then
                     ' Loop through each selected shape

@@ -190,8 +190,8 @@ Class TableHeatMap_Generator
             Exit Sub
         End If
 
-        ApplyHeatmapToSelectedCells(selection)
-        Me.Close()
+        ' The window stays open when the ranges are invalid, so they can be corrected.
+        If ApplyHeatmapToSelectedCells(selection) Then Me.Close()
     End Sub
 
     ''' <summary>
@@ -304,18 +304,19 @@ Class TableHeatMap_Generator
         Return ranges
     End Function
 
-    Private Sub ApplyHeatmapToSelectedCells(selection As PowerPoint.Selection)
+    ' Returns False only when no valid range was read, so the caller keeps the window open.
+    Private Function ApplyHeatmapToSelectedCells(selection As PowerPoint.Selection) As Boolean
         Try
             ' 1. Get Ranges (Handles Range Validation and Overlap Validation)
             Dim ranges = GetRangesFromUI()
             ' Any warning for invalid ranges was already shown, so an empty or missing result
             ' simply stops here.
-            If ranges Is Nothing OrElse ranges.Count = 0 Then Exit Sub
+            If ranges Is Nothing OrElse ranges.Count = 0 Then Return False
 
             ' 2. Handle Selected Shapes (Full Table Selection)
             If selection Is Nothing Then
                 MsgBox("Nothing selected. Please select or highlight table cells.", MsgBoxStyle.Exclamation)
-                Exit Sub
+                Return True
 
             ElseIf selection.Type = PowerPoint.PpSelectionType.ppSelectionShapes Then
 
@@ -329,7 +330,7 @@ Class TableHeatMap_Generator
                         totalColored += ApplyHeatmapToTableCells(wholeTable, ranges)
                     End If
                 Next
-                Exit Sub
+                Return True
 
                 ' 3. Handle Highlighted Text
             ElseIf selection.Type = PowerPoint.PpSelectionType.ppSelectionText Then
@@ -339,7 +340,7 @@ Class TableHeatMap_Generator
                 ' --- 3. Empty Selection Check ---
                 If String.IsNullOrWhiteSpace(selText) Then
                     MsgBox("No text found in selection. Make sure you highlight the cells' text.", MsgBoxStyle.Exclamation)
-                    Exit Sub
+                    Return True
                 End If
 
                 ' Build token dictionary (tokens preserved)
@@ -371,7 +372,8 @@ Class TableHeatMap_Generator
             ' --- General Error/Invalid Input Catch ---
             MsgBox("Invalid or overlapping ranges detected between ranges")
         End Try
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
     ''' Fills each cell whose trimmed text parses as a number inside a range, both ends inclusive,
@@ -538,7 +540,8 @@ Class TableHeatMap_Generator
             Exit Sub
         End Try
 
-        If selection Is Nothing OrElse selection.ShapeRange Is Nothing OrElse selection.ShapeRange.Count = 0 Then
+        ' ShapeRange throws when nothing or only slides are selected, so those are checked first.
+        If selection Is Nothing OrElse selection.Type = PowerPoint.PpSelectionType.ppSelectionNone OrElse selection.Type = PowerPoint.PpSelectionType.ppSelectionSlides OrElse selection.ShapeRange Is Nothing OrElse selection.ShapeRange.Count = 0 Then
             MsgBox("Please select a table first.", MsgBoxStyle.Exclamation)
             Exit Sub
         End If
