@@ -89,12 +89,13 @@ Partial Public Class ChartGuestimator
         End If
 
         ' Get the axis values from the textboxes
-        Dim xMin As Double = Double.Parse(txtXMin.Text)
-        ' Double.Parse throws on empty or non-numeric text and follows the current culture's
+        Dim xMin, xMax, yMin, yMax As Double
+        ' Double.TryParse fails on empty or non-numeric text and follows the current culture's
         ' decimal separator.
-        Dim xMax As Double = Double.Parse(txtXMax.Text)
-        Dim yMin As Double = Double.Parse(txtYMin.Text)
-        Dim yMax As Double = Double.Parse(txtYMax.Text)
+        If Not (Double.TryParse(txtXMin.Text, xMin) AndAlso Double.TryParse(txtXMax.Text, xMax) AndAlso Double.TryParse(txtYMin.Text, yMin) AndAlso Double.TryParse(txtYMax.Text, yMax)) Then
+            MessageBox.Show("Please enter a number in each axis box.", "Error", MessageBoxButton.OK, MessageBoxImage.Error)
+            Return
+        End If
 
         ' List to hold points
         Dim pointList As New List(Of Tuple(Of Double?, Double?, Double?))()
@@ -102,10 +103,11 @@ Partial Public Class ChartGuestimator
         ' Get the selected chart type
         Dim chartType As String = If(LineChartRadio.IsChecked, "Line", If(BubbleChartRadio.IsChecked, "Bubble", "StackedBar"))
 
-        ' Get selected shapes in PowerPoint
-        Dim pptSelection As PowerPoint.ShapeRange = pptApp.ActiveWindow.Selection.ShapeRange
+        ' Get selected shapes in PowerPoint; with nothing or only slides selected there is no shape
+        ' range to read.
+        Dim pptSelection As PowerPoint.ShapeRange = If(pptApp.ActiveWindow.Selection.Type < PowerPoint.PpSelectionType.ppSelectionShapes, Nothing, pptApp.ActiveWindow.Selection.ShapeRange)
 
-        If pptSelection.Count = 0 Then
+        If pptSelection Is Nothing OrElse pptSelection.Count = 0 Then
             MessageBox.Show("Please select one or more shapes.", "Error", MessageBoxButton.OK, MessageBoxImage.Error)
             Return
         End If
@@ -175,6 +177,8 @@ Partial Public Class ChartGuestimator
             Dim lastY As Double? = Nothing ' Use Nullable(Of Double)
 
             For Each shape As Object In pptSelection
+                ' Each shape is its own bar, so its first node starts a new run.
+                lastY = Nothing
                 If shape.Type = X.MsoShapeType.msoFreeform Then
                     For i As Object = 1 To shape.Nodes.Count
                         Dim node As Object = shape.Nodes(i)
@@ -219,7 +223,7 @@ Partial Public Class ChartGuestimator
             ' receives fewer than 75 rows.
             loader.Show()
             ' The workbook is left open and unsaved for the user. Alerts are turned off so Excel
-            ' doesn't prompt while cells are written.
+            ' doesn't prompt while cells are written, and back on once they are.
             Dim excelApp As W.Excel.Application = New W.Excel.Application With {
             .Visible = True,
             .DisplayAlerts = False
@@ -244,6 +248,7 @@ Partial Public Class ChartGuestimator
             ' Auto-fit columns for better visibility
             worksheet.Columns("A:C").AutoFit()
             loader.Close()
+            excelApp.DisplayAlerts = True
             excelApp.Visible = True
         ElseIf pointList.Count <= 75 Then
             ' Add a table to the slide if the number of points is less than 75
@@ -285,7 +290,7 @@ Partial Public Class ChartGuestimator
     ''' The window has no title bar (WindowStyle None), so dragging any part of the grid moves it.
     ''' </summary>
     Private Sub Grid_MouseDown(sender As Object, e As MouseButtonEventArgs)
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
     Private Sub BtnCheckPlot_Click(sender As Object, e As RoutedEventArgs) Handles BtnCheckPlot.Click
@@ -293,10 +298,11 @@ Partial Public Class ChartGuestimator
         Dim pptApp As PowerPoint.Application = Globals.ThisAddIn.Application
         Dim pptSlide As Object = pptApp.ActiveWindow.View.Slide
 
-        ' Check if shape is selected
-        Dim pptSelection As PowerPoint.ShapeRange = pptApp.ActiveWindow.Selection.ShapeRange
+        ' Check if shape is selected; with nothing or only slides selected there is no shape range
+        ' to read.
+        Dim pptSelection As PowerPoint.ShapeRange = If(pptApp.ActiveWindow.Selection.Type < PowerPoint.PpSelectionType.ppSelectionShapes, Nothing, pptApp.ActiveWindow.Selection.ShapeRange)
 
-        If pptSelection.Count = 0 Then
+        If pptSelection Is Nothing OrElse pptSelection.Count = 0 Then
             MessageBox.Show("Please select a shape to check the plot.", "Error", MessageBoxButton.OK, MessageBoxImage.Error)
             Return
         End If

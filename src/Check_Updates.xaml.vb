@@ -11,7 +11,12 @@ Imports System.Windows.Threading
 ''' </summary>
 Public Class Check_Updates
 
+    ' Set while a check runs, so a second click starts no second check.
+    Private checking As Boolean
+
     Private Sub CheckForUpdates_Click(sender As Object, e As RoutedEventArgs)
+        If checking Then Return
+        checking = True
         ' BorderGlowLoop repeats forever, so it runs until stopped.
         Dim ColorChangeAnimation As Storyboard = CType(Resources("BorderGlowLoop"), Storyboard)
         ColorChangeAnimation.Begin()
@@ -35,10 +40,12 @@ Public Class Check_Updates
         'Initializing a timer and setting its interval
         Dim timer As New DispatcherTimer With {.Interval = TimeSpan.FromSeconds(2)}
         'Event handler that runs when the interval time passes
-        AddHandler timer.Tick, Sub(s, args)
-                                   ' Stopped first so the check runs only once per click.
+        AddHandler timer.Tick, Async Sub(s, args)
+                                   ' Stopped first so the check runs only once per click. The
+                                   ' lookup runs off the UI thread, so the window keeps responding.
                                    timer.Stop()
-                                   Dim stoupdate = AddInChecker.CheckForUpdates()
+                                   Dim stoupdate = Await Task.Run(Function() AddInChecker.CheckForUpdates())
+                                   checking = False
 
 
                                    ' Only an exact match with GlobalData.VersionNow counts as up
@@ -67,7 +74,7 @@ Public Class Check_Updates
 
     Private Sub AnimatedBorder_MouseDown(sender As Object, e As MouseButtonEventArgs) Handles AnimatedBorder.MouseDown
         ' This function is needed to enable the window to be draggable to a new location
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
 End Class

@@ -6,14 +6,19 @@ Imports System.Windows.Media.Animation
 
 Public Class CustomClient_CheckUpdates
 
+    ' Set while a check runs, so a second click starts no second check.
+    Private checking As Boolean
+
     Private Sub Grid_MouseDown(sender As Object, e As MouseButtonEventArgs)
-        DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then DragMove()
     End Sub
 
     Private Sub CloseBtn_Click(sender As Object, e As RoutedEventArgs) Handles CloseBtn.Click
         Me.Close()
     End Sub
     Private Sub CheckForUpdates_Click(sender As Object, e As RoutedEventArgs)
+        If checking Then Return
+        checking = True
         Dim storyboard = CType(Me.Resources("BorderGlowLoop"), Storyboard)
         storyboard.Begin()
 
@@ -30,14 +35,22 @@ Public Class CustomClient_CheckUpdates
 
         Dim timer As New System.Windows.Threading.DispatcherTimer()
         timer.Interval = TimeSpan.FromSeconds(5)
-        AddHandler timer.Tick, Sub(s, args)
+        AddHandler timer.Tick, Async Sub(s, args)
                                    ' Stopped first so the check runs once per click;
-                                   ' DispatcherTimer ticks on the UI thread, so the queries run
-                                   ' there too.
+                                   ' DispatcherTimer ticks on the UI thread, so the queries are
+                                   ' sent off it.
                                    timer.Stop()
 
-                                   Dim customClientVersion = CustomClient_AddChecker.GetCustomClientVersionFromConfig()
-                                   Dim currentVersion = CustomClient_AddChecker.GetVersionFromCustomClient()
+                                   Dim customClientVersion, currentVersion As String
+                                   Try
+                                       customClientVersion = Await Task.Run(Function() CustomClient_AddChecker.GetCustomClientVersionFromConfig())
+                                       currentVersion = Await Task.Run(Function() CustomClient_AddChecker.GetVersionFromCustomClient())
+                                   Catch ex As Exception
+                                       MsgBox("Could not check for updates: " & ex.Message)
+                                       Return
+                                   Finally
+                                       checking = False
+                                   End Try
 
                                    ' Any mismatch opens the updater, not only an older version;
                                    ' two empty results count as up to date.

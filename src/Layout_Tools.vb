@@ -178,6 +178,36 @@ Partial Public Class Layout_Tools
             CentertAlign.IsEnabled = False
             BottomAlign.IsEnabled = False
             Swap.IsEnabled = False
+            leftTP.IsEnabled = False
+            TopP.IsEnabled = False
+            RightTP.IsEnabled = False
+            LeftP.IsEnabled = False
+            CentertP.IsEnabled = False
+            RightP.IsEnabled = False
+            LeftBP.IsEnabled = False
+            BottomP.IsEnabled = False
+            RightBP.IsEnabled = False
+            ResizeWidth.IsEnabled = False
+            ResizeHeight.IsEnabled = False
+            SameHeightandWidth.IsEnabled = False
+            ResizeLeft.IsEnabled = False
+            ResizeRight.IsEnabled = False
+            ResizeTop.IsEnabled = False
+            ResizeBottom.IsEnabled = False
+            DockLeft.IsEnabled = False
+            DockRight.IsEnabled = False
+            DockTop.IsEnabled = False
+            DockBottom.IsEnabled = False
+            DockStretchBottom.IsEnabled = False
+            DockStretchTop.IsEnabled = False
+            DockStretchLeft.IsEnabled = False
+            DockStretchRight.IsEnabled = False
+            SimilarShape.IsEnabled = False
+            SimilarOutlineColor.IsEnabled = False
+            SimilarFillColor.IsEnabled = False
+            SimilarFont.IsEnabled = False
+            SimilarWidth.IsEnabled = False
+            SimilarHeight.IsEnabled = False
             HorizontalDistribution.IsEnabled = False
             VerticalDistribution.IsEnabled = False
         End Try
@@ -205,11 +235,14 @@ Partial Public Class Layout_Tools
     End Sub
 
     ''' <summary>
-    ''' Wn is not read. The box is filled from ActiveWindow's view, the same as in the selection
-    ''' handler.
+    ''' The box is filled from the show window's view, so it tracks the slide being shown.
     ''' </summary>
     Private Sub pptApp_SlideShowNextSlide(Wn As PowerPoint.SlideShowWindow) Handles pptApp.SlideShowNextSlide
-        UpdateTextBoxToSelectedSlide()
+        Try
+            EboxSlide.Text = Wn.View.Slide.SlideIndex.ToString()
+        Catch ex As Exception
+
+        End Try
     End Sub
     ''' <summary>
     ''' The align, distribute, swap, resize, select-similar and dock buttons all follow this

@@ -30,8 +30,8 @@ Partial Public Class Layout_Tools
         Dim newTop As Double = (top + height / 2) - (slideHeight / 2)
 
         ' Set the new location of the window.
-        pptWindow.Presentation.Windows(1).Left = newLeft
-        pptWindow.Presentation.Windows(1).Top = newTop
+        pptWindow.Left = newLeft
+        pptWindow.Top = newTop
     End Sub
 
 

@@ -26,7 +26,7 @@ Public Class S_Key_List
     End Sub
 
     Private Sub Grid_MouseDown(sender As Object, e As MouseButtonEventArgs)
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
     Public Sub New()
@@ -104,6 +104,6 @@ Public Class S_Key_List
     ''' to move it. DragMove only works while the left mouse button is held down.
     ''' </summary>
     Private Sub Border_MouseDown(sender As Object, e As MouseButtonEventArgs)
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 End Class

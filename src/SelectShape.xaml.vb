@@ -42,8 +42,9 @@ Public Class SelectShape
                 If FontStyleWV IsNot Nothing Then
                     If FontStyleWV.IsChecked Then
                         ' A shape without a text frame cannot match on font, so it is excluded
-                        ' whenever Font Style is ticked.
-                        If shape.HasTextFrame Then
+                        ' whenever Font Style is ticked, as is every shape when the reference has
+                        ' no text frame.
+                        If shape.HasTextFrame AndAlso selectedShape.HasTextFrame Then
                             [select] = [select] AndAlso (shape.TextFrame.TextRange.Font.Name = selectedShape.TextFrame.TextRange.Font.Name)
                         Else
                             [select] = False
@@ -93,7 +94,7 @@ Public Class SelectShape
 
     Private Sub Grid_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
         ' The window has no title bar (WindowStyle None), so dragging the header moves it.
-        DragMove()
+        If e.LeftButton = Input.MouseButtonState.Pressed Then DragMove()
     End Sub
 
     Sub SelectSimilarShapes()

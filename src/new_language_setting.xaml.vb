@@ -200,6 +200,6 @@ Public Class New_Language_Setting
     End Sub
     Private Sub Grid_MouseDown(ByVal sender As Object, ByVal e As Input.MouseButtonEventArgs)
         ' The window has no title bar, so dragging the border is the only way to move it.
-        Me.DragMove()
+        If e.LeftButton = Input.MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 End Class
