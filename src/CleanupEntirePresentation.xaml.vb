@@ -251,11 +251,11 @@ Public Class CleanupEntirePresentation
 
             If pres IsNot Nothing Then
                 For Each currentSlide As Microsoft.Office.Interop.PowerPoint.Slide In pres.Slides
-                    ' Only ink shapes directly in Slide.Shapes (type 22 msoInk, 23 msoInkComment)
+                    ' Only ink shapes directly in Slide.Shapes (msoInk, msoInkComment)
                     ' are deleted, from the last index down because the collection shrinks.
                     ' Shapes inside groups are not visited.
                     For i As Integer = currentSlide.Shapes.Count To 1 Step -1
-                        If currentSlide.Shapes(i).Type = 22 OrElse currentSlide.Shapes(i).Type = 23 Then currentSlide.Shapes(i).Delete()
+                        If currentSlide.Shapes(i).Type = MsoShapeType.msoInk OrElse currentSlide.Shapes(i).Type = MsoShapeType.msoInkComment Then currentSlide.Shapes(i).Delete()
                     Next i
                 Next currentSlide
 

@@ -259,10 +259,10 @@ Public Class CleanupSelectedSlide
                 If pptApp.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionShapes Then
                     Dim selectedShapes As Selection
                     selectedShapes = pptApp.ActiveWindow.Selection
-                    ' Only selected ink shapes (type 22 msoInk, 23 msoInkComment) are deleted, from
+                    ' Only selected ink shapes (msoInk, msoInkComment) are deleted, from
                     ' the last index down so each delete leaves the earlier indices in place.
                     For i As Integer = selectedShapes.ShapeRange.Count To 1 Step -1
-                        If selectedShapes.ShapeRange(i).Type = 22 OrElse selectedShapes.ShapeRange(i).Type = 23 Then selectedShapes.ShapeRange(i).Delete()
+                        If selectedShapes.ShapeRange(i).Type = MsoShapeType.msoInk OrElse selectedShapes.ShapeRange(i).Type = MsoShapeType.msoInkComment Then selectedShapes.ShapeRange(i).Delete()
                     Next i
                     MsgBox("Ink has been removed from the selected shape(s).", vbInformation)
                 Else

@@ -115,13 +115,17 @@ Partial Public Class Layout_Tools
 
             ' ShapeRange is read only for a shape selection. For a slide, text or empty selection,
             ' shapeCount stays 0 and every tool below is disabled. A cursor inside a shape's text
-            ' counts as a text selection, not a shape selection.
-            If pptApp IsNot Nothing AndAlso
-               pptApp.ActiveWindow IsNot Nothing AndAlso
-               pptApp.ActiveWindow.Selection.Type = PowerPoint.PpSelectionType.ppSelectionShapes Then
+            ' counts as a text selection, not a shape selection. When there is no window to read,
+            ' shapeCount also stays 0, so every tool is disabled.
+            Try
+                If pptApp IsNot Nothing AndAlso
+                   pptApp.ActiveWindow IsNot Nothing AndAlso
+                   pptApp.ActiveWindow.Selection.Type = PowerPoint.PpSelectionType.ppSelectionShapes Then
 
-                shapeCount = pptApp.ActiveWindow.Selection.ShapeRange.Count
-            End If
+                    shapeCount = pptApp.ActiveWindow.Selection.ShapeRange.Count
+                End If
+            Catch ex As Exception
+            End Try
 
 
             ' Align, swap, table position, resize and dock all need at least two shapes. For table
@@ -178,36 +182,6 @@ Partial Public Class Layout_Tools
             CentertAlign.IsEnabled = False
             BottomAlign.IsEnabled = False
             Swap.IsEnabled = False
-            leftTP.IsEnabled = False
-            TopP.IsEnabled = False
-            RightTP.IsEnabled = False
-            LeftP.IsEnabled = False
-            CentertP.IsEnabled = False
-            RightP.IsEnabled = False
-            LeftBP.IsEnabled = False
-            BottomP.IsEnabled = False
-            RightBP.IsEnabled = False
-            ResizeWidth.IsEnabled = False
-            ResizeHeight.IsEnabled = False
-            SameHeightandWidth.IsEnabled = False
-            ResizeLeft.IsEnabled = False
-            ResizeRight.IsEnabled = False
-            ResizeTop.IsEnabled = False
-            ResizeBottom.IsEnabled = False
-            DockLeft.IsEnabled = False
-            DockRight.IsEnabled = False
-            DockTop.IsEnabled = False
-            DockBottom.IsEnabled = False
-            DockStretchBottom.IsEnabled = False
-            DockStretchTop.IsEnabled = False
-            DockStretchLeft.IsEnabled = False
-            DockStretchRight.IsEnabled = False
-            SimilarShape.IsEnabled = False
-            SimilarOutlineColor.IsEnabled = False
-            SimilarFillColor.IsEnabled = False
-            SimilarFont.IsEnabled = False
-            SimilarWidth.IsEnabled = False
-            SimilarHeight.IsEnabled = False
             HorizontalDistribution.IsEnabled = False
             VerticalDistribution.IsEnabled = False
         End Try

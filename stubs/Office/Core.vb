@@ -23,6 +23,8 @@ Namespace Microsoft.Office.Core
         msoMedia = 16
         msoTextBox = 17
         msoTable = 19
+        msoInk = 22
+        msoInkComment = 23
         msoSmartArt = 24
     End Enum
     Public Enum MsoAutoShapeType
