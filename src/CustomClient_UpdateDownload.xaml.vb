@@ -93,7 +93,7 @@ Public Class CustomClient_UpdateDownload
         End Try
     End Sub
 
-    Private Sub InstallUpdate()
+    Private Function InstallUpdate() As Boolean
         Try
             Dim name As String = GlobalData.clientName
             Dim zipPath As String = IO.Path.Combine(IO.Path.GetTempPath(), String.Format("{0}.zip", name))
@@ -104,11 +104,13 @@ Public Class CustomClient_UpdateDownload
 
             ' Start the installer
             Process.Start(extractedInstallerPath)
+            Return True
 
         Catch ex As Exception
             MsgBox("Error starting the installation: " & ex.Message)
+            Return False
         End Try
-    End Sub
+    End Function
 
     Private Function ExtractAndRunInstaller(zipPath As String) As String
         Dim name As String = GlobalData.clientName
@@ -178,7 +180,7 @@ Public Class CustomClient_UpdateDownload
     End Sub
 
     Private Sub Border_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-        Me.DragMove()
+        If e.LeftButton = Input.MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
     Private Sub Remind_Click(sender As Object, e As RoutedEventArgs)
@@ -194,8 +196,8 @@ Public Class CustomClient_UpdateDownload
         End If
         CheckExistingFolder()
         ' Download and install the update
-        Await DownloadUpdateAsync(updateUrl)
-        InstallUpdate()
+        If Not Await DownloadUpdateAsync(updateUrl) Then Return
+        If Not InstallUpdate() Then Return
         UpdateClientVersionInConfig()
 
         ' Add a delay to ensure all processes are completed
@@ -208,7 +210,7 @@ Public Class CustomClient_UpdateDownload
     End Sub
 
 
-    Private Async Function DownloadUpdateAsync(url As String) As Task
+    Private Async Function DownloadUpdateAsync(url As String) As Task(Of Boolean)
         Dim updateLoader As New UpdateLoader()
         Dim webClient As WebClient = New WebClient()
         Dim downloadedFile As String = String.Empty
@@ -244,5 +246,6 @@ Public Class CustomClient_UpdateDownload
             End Try
         End If
 
+        Return downloadedFile <> String.Empty
     End Function
 End Class

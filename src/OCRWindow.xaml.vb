@@ -84,10 +84,9 @@ Public Class OCRWindow
         Dim rowData As List(Of List(Of String))
 
 
-        ' Tab-separated content without the word "level" is read as a plain grid. Any reply with
-        ' no tab, or containing "level" anywhere, goes to ParseTsv. A plain text reply there has
-        ' fewer than 12 columns, so it yields zero words.
-        If tsvContent.Contains(vbTab) AndAlso Not tsvContent.Contains("level") Then
+        ' Any reply that does not start with the Tesseract header "level<TAB>" is read as a plain
+        ' grid, a single column included. An empty reply or a Tesseract TSV goes to ParseTsv.
+        If tsvContent <> "" AndAlso Not tsvContent.StartsWith("level" & vbTab) Then
             'OpenAI TSV with headers
             rowData = ParseSimpleTsv(tsvContent)
         Else
@@ -103,7 +102,7 @@ Public Class OCRWindow
 
         Dim rowCount As Integer = rowData.Count
         ' rowData is non-empty at this point. The grid path always has at least one line, since
-        ' the content contains a tab. The geometry path exits on zero words. Shorter rows leave
+        ' the content is not empty. The geometry path exits on zero words. Shorter rows leave
         ' their trailing cells empty.
         Dim colCount As Integer = rowData.Max(Function(r) r.Count)
         ' The table height is 24 points per row with a floor of 60. For example, 2 rows give 60
@@ -135,7 +134,7 @@ Public Class OCRWindow
 
         Dim rowData As List(Of List(Of String))
 
-        If tsvContent.Contains(vbTab) AndAlso Not tsvContent.Contains("level") Then
+        If tsvContent <> "" AndAlso Not tsvContent.StartsWith("level" & vbTab) Then
             rowData = ParseSimpleTsv(tsvContent)
         Else
             Dim words As List(Of System.Tuple(Of Integer, Integer, String, Integer)) = ParseTsv(tsvContent)
@@ -164,7 +163,7 @@ Public Class OCRWindow
         Dim colCount As Integer
         Dim table As Word.Table
 
-        If tsvContent.Contains(vbTab) AndAlso Not tsvContent.Contains("level") Then
+        If tsvContent <> "" AndAlso Not tsvContent.StartsWith("level" & vbTab) Then
             rowData = ParseSimpleTsv(tsvContent)
         Else
             Dim words As List(Of Tuple(Of Integer, Integer, String, Integer)) = ParseTsv(tsvContent)
@@ -312,38 +311,45 @@ Public Class OCRWindow
             Dim loading_1 = New CCloading1 With {.LoadingMessage = "Scanning"}
             loading_1.Show()
 
-            Dim finalOutText As String
-            If selection.Contains("table") Then
-                finalOutText = Await RunOcrWithOpenAI(bitmap, selection)
-            Else
-                Dim plaintext As String = Await RunOcrWithOpenAI(bitmap, selection)
-                finalOutText = plaintext
-            End If
+            Try
+                Dim finalOutText As String
+                If selection.Contains("table") Then
+                    finalOutText = Await RunOcrWithOpenAI(bitmap, selection)
+                Else
+                    Dim plaintext As String = Await RunOcrWithOpenAI(bitmap, selection)
+                    finalOutText = plaintext
+                End If
 
-            Select Case selection
-                Case Is = "ppt_table"
-                    SendToPowerPoint(finalOutText)
-                Case Is = "excel_table"
-                    SendToExcelFromTSV(finalOutText)
-                Case Is = "word_table"
-                    SendToWord(finalOutText)
-                Case Is = "ppt_text"
-                    SendToPowerPointTextMode(finalOutText)
-                Case Is = "word_text"
-                    SendToWordTextMode(finalOutText)
-                Case Is = "clipboard_text"
-                    System.Windows.Clipboard.SetText(finalOutText)
-                    Dim process As New Process()
-                    process.StartInfo.FileName = "notepad.exe"
-                    process.Start()
-                    ' The paste waits until Notepad accepts input. Ctrl+V still goes to whichever
-                    ' window has focus.
-                    process.WaitForInputIdle()
-                    SendKeys.SendWait("^v")
-            End Select
+                Select Case selection
+                    Case Is = "ppt_table"
+                        SendToPowerPoint(finalOutText)
+                    Case Is = "excel_table"
+                        SendToExcelFromTSV(finalOutText)
+                    Case Is = "word_table"
+                        SendToWord(finalOutText)
+                    Case Is = "ppt_text"
+                        SendToPowerPointTextMode(finalOutText)
+                    Case Is = "word_text"
+                        SendToWordTextMode(finalOutText)
+                    Case Is = "clipboard_text"
+                        System.Windows.Clipboard.SetText(finalOutText)
+                        Dim process As New Process()
+                        process.StartInfo.FileName = "notepad.exe"
+                        process.Start()
+                        ' The paste waits until Notepad accepts input. Ctrl+V still goes to whichever
+                        ' window has focus.
+                        process.WaitForInputIdle()
+                        SendKeys.SendWait("^v")
+                End Select
 
-            loading_1.Close()
-            Me.Close()
+                loading_1.Close()
+                Me.Close()
+            Catch ex As Exception
+                loading_1.Close()
+                System.Windows.MessageBox.Show("OCR failed: " & ex.Message)
+            Finally
+                bitmap.Dispose()
+            End Try
         End If
     End Sub
     Public Async Function RunOcrWithOpenAI(bmp As Bitmap, outputTarget As String) As Task(Of String)

@@ -365,7 +365,7 @@ Public Class OCRWindow_Text
 
     Private Sub Grid_MouseDown(sender As Object, e As MouseButtonEventArgs)
         ' DragMove only works while the left button is down.
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove()
     End Sub
     Private Sub Btn_Close_Click(sender As Object, e As RoutedEventArgs) Handles Btn_Close.Click
         Me.Close()
@@ -387,45 +387,51 @@ Public Class OCRWindow_Text
             loading.LoadingMessage = "Scanning"
             loading.Show()
 
-            ' Get OCR output from OpenAI
-            Dim ocrText As String
-            If outputTarget.Contains("table") Then
-                ocrText = Await RunOcrWithOpenAI(bmp, outputTarget)
-            Else
-                ocrText = Await RunOcrWithOpenAI(bmp, outputTarget)
-            End If
+            Try
+                ' Get OCR output from OpenAI
+                Dim ocrText As String
+                If outputTarget.Contains("table") Then
+                    ocrText = Await RunOcrWithOpenAI(bmp, outputTarget)
+                Else
+                    ocrText = Await RunOcrWithOpenAI(bmp, outputTarget)
+                End If
 
-            Select Case outputTarget
-                Case "ppt_table"
-                    SendToPowerPoint(ocrText)
+                Select Case outputTarget
+                    Case "ppt_table"
+                        SendToPowerPoint(ocrText)
 
-                Case "excel_table"
-                    SendToExcelFromTSV(ocrText)
-                Case "word_table"
-                    SendToWord(ocrText)
+                    Case "excel_table"
+                        SendToExcelFromTSV(ocrText)
+                    Case "word_table"
+                        SendToWord(ocrText)
 
-                Case "ppt_text"
-                    SendToPowerPointTextMode(ocrText)
+                    Case "ppt_text"
+                        SendToPowerPointTextMode(ocrText)
 
-                Case "word_text"
-                    SendToWordTextMode(ocrText)
+                    Case "word_text"
+                        SendToWordTextMode(ocrText)
 
-                Case "clipboard_text"
-                    ' The clipboard is filled before Notepad starts. WaitForInputIdle lets Notepad
-                    ' reach its message loop so that the Ctrl+V from SendKeys lands in it as the
-                    ' foreground window.
-                    System.Windows.Clipboard.SetText(ocrText)
-                    Dim clipProc As New Process()
-                    clipProc.StartInfo.FileName = "notepad.exe"
-                    clipProc.Start()
-                    clipProc.WaitForInputIdle()
-                    System.Windows.Forms.SendKeys.SendWait("^v")
+                    Case "clipboard_text"
+                        ' The clipboard is filled before Notepad starts. WaitForInputIdle lets Notepad
+                        ' reach its message loop so that the Ctrl+V from SendKeys lands in it as the
+                        ' foreground window.
+                        System.Windows.Clipboard.SetText(ocrText)
+                        Dim clipProc As New Process()
+                        clipProc.StartInfo.FileName = "notepad.exe"
+                        clipProc.Start()
+                        clipProc.WaitForInputIdle()
+                        System.Windows.Forms.SendKeys.SendWait("^v")
 
-            End Select
-            ' Reached only if the request and the output step succeed. An exception leaves the
-            ' loading window open.
-            loading.Close()
-            Me.Close()
+                End Select
+                ' Reached only if the request and the output step succeed.
+                loading.Close()
+                Me.Close()
+            Catch ex As Exception
+                loading.Close()
+                System.Windows.MessageBox.Show("OCR failed: " & ex.Message)
+            Finally
+                bmp.Dispose()
+            End Try
         End If
     End Sub
     Public Async Function RunOcrWithOpenAI(bmp As Bitmap, outputTarget As String) As Task(Of String)

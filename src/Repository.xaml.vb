@@ -196,7 +196,7 @@ Public Class Repository
         For Each si In repositoryItems.Where(Function(i) i.IsChecked)
 
             ' Clean file name by removing unwanted characters and extra spaces
-            Dim folderName As String = si.Category.Replace(",", "").Replace("  ", " ").Trim()
+            Dim folderName As String = GetPptFileName(si.FilePath).Replace(",", "").Replace("  ", " ").Trim()
             Dim pptFile As String = folderName + ".pptx"
             Dim defaultPptPath As String = Path.Combine(defaultFolder, pptFile)
 
@@ -288,7 +288,7 @@ Public Class Repository
 
             selectedSlideItem = New SlideItem With {
             .ImageSource = item.ImageUri,
-            .PptFileName = item.Category & ".pptx",
+            .PptFileName = GetPptFileName(item.FilePath) & ".pptx",
             .SlideIndex = item.SlideIndex
         }
 

@@ -94,6 +94,7 @@ Public Class SendSlides
         Dim saveFilePath As String = Path.Combine(Path.GetTempPath(), fileName)
 
         Dim rdpEmailAddress As String = String.Empty
+        Dim copySaved As Boolean = False
 
         Try
             If pptApp Is Nothing OrElse pptApp.Presentations.Count = 0 Then
@@ -106,6 +107,7 @@ Public Class SendSlides
             If Entire_Presentation.IsChecked = True Then
                 ' Save the entire presentation as a new file
                 activePresentation.SaveCopyAs(saveFilePath)
+                copySaved = True
             ElseIf Selected_Slide.IsChecked = True Then
                 Dim customFileName As String = NameOfPresentation.Text
                 Dim includeDateTime As Boolean = CBool(DateAndTime.IsChecked)
@@ -177,7 +179,7 @@ Public Class SendSlides
                 Dim wdApp As Object = inspector.WordEditor
                 Dim description As String = "<Description>"
                 If DateAndTime.IsChecked = True Then
-                    description = description & "<br>Due: " & DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss")
+                    description = description & vbCr & "Due: " & DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss")
                 End If
                 ' InsertBefore puts the text ahead of any existing body content.
                 wdApp.Range.InsertBefore(description)
@@ -196,6 +198,11 @@ Public Class SendSlides
 
         Catch ex As System.Exception
             MsgBox("An error occurred: " & ex.Message)
+        Finally
+            ' Every other exit also removes the saved copy.
+            If copySaved Then
+                Try : File.Delete(saveFilePath) : Catch : End Try
+            End If
         End Try
 
     End Sub
@@ -207,7 +214,7 @@ Public Class SendSlides
     ' at the top of the TaskPaine
     Private Sub Border_MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
         ' DragMove works only while the left button is held down.
-        DragMove() ' WPF method that allows a window to be dragged if the WindowStyle is set to none
+        If e.LeftButton = System.Windows.Input.MouseButtonState.Pressed Then DragMove() ' WPF method that allows a window to be dragged if the WindowStyle is set to none
     End Sub
 
 #End Region

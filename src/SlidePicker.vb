@@ -95,6 +95,8 @@ Partial Public Class SlidePicker
         ' This uses the running PowerPoint instance from the running object table, not
         ' Globals.ThisAddIn.Application.
         pptApp = CType(Marshal.GetActiveObject("PowerPoint.Application"), PowerPoint.Application)
+        ' With no presentation open, the list stays empty.
+        If pptApp.Presentations.Count = 0 Then Return
         currentPresentation = pptApp.ActivePresentation
         PresentationFilePath = currentPresentation.FullName
 
@@ -412,6 +414,8 @@ Partial Public Class SlidePicker
                                   MessageBox.Show("An error occurred: " & ex.Message)
                                   loadingWindow.Close()
                               End Sub)
+            ' Remove the saved copy if it was already written.
+            Try : IO.File.Delete(tempFilePath) : Catch : End Try
         End Try
     End Function
 
@@ -519,7 +523,7 @@ Partial Public Class SlidePicker
                            ' Display the email
                            email.Display()
 
-                           ' Add HTML code to the email body
+                           ' Add the description to the email body
                            Try
                                ' Use the retry mechanism for the GetInspector and WordEditor calls
                                Dim inspector As Object = RetryComCall(Function() email.GetInspector(), retries:=3, delayMs:=500)
@@ -529,11 +533,11 @@ Partial Public Class SlidePicker
                                ' Dispatcher from inside Task.Run.
                                Dispatcher.Invoke(Sub()
                                                      If Me.DateAndTime.IsChecked Then
-                                                         insertHtml = insertHtml & "<br>Due: " & DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss")
+                                                         insertHtml = insertHtml & vbCr & "Due: " & DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss")
                                                      End If
                                                  End Sub)
 
-                               ' Insert the HTML at the start of the email body
+                               ' Insert the text at the start of the email body
                                wordDoc.Range().InsertBefore(insertHtml)
                            Catch ex As Exception
                                MessageBox.Show("Failed to insert email body: " & ex.Message)

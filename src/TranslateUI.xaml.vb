@@ -16,7 +16,7 @@ Public Class TranslateUI
     End Sub
 
     Private Sub Grid_MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
-        Me.DragMove()
+        If e.LeftButton = System.Windows.Input.MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
     Private Sub AddTranslatedLabel_AllPresentation(slide As Slide)
@@ -176,12 +176,13 @@ Public Class TranslateUI
 
                     Return String.Join(" ", translatedTexts)
                 Else
-                    Return "Error: Unexpected DeepL response format."
+                    Throw New Exception("Unexpected DeepL response format.")
                 End If
             End Using
 
         Catch ex As Exception
-            Return "Error: " & ex.Message
+            ' The caller falls back to the original text.
+            Throw
         End Try
     End Function
 
@@ -386,7 +387,8 @@ Public Class TranslateUI
             If Not String.IsNullOrEmpty(originalText) Then
                 ' Translate the text
                 Dim translatedText As String = Await CallTranslateAPIAsync(originalText, targetLanguage)
-                paragraphRange.Text = translatedText
+                ' Keep the paragraph break that the trimmed translation lacks.
+                paragraphRange.Text = translatedText & If(paragraphRange.Text.EndsWith(vbCr), vbCr, "")
 
                 If hasBullet Then
                     paragraphRange.ParagraphFormat.Bullet.Type = bulletType
