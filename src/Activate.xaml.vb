@@ -103,7 +103,7 @@ Public Class Activate
 
     Private Sub Border_MouseDown(sender As Object, e As Windows.Input.MouseButtonEventArgs)
         ' This function is needed to enable the window to be draggable to a new location
-        Me.DragMove()
+        If e.LeftButton = Windows.Input.MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
 End Class

@@ -11,6 +11,6 @@ Public Class Error_Handling
     ''' With no title bar, this border is what lets the user drag the window.
     ''' </summary>
     Private Sub Border_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-        DragMove()
+        If e.LeftButton = Input.MouseButtonState.Pressed Then DragMove()
     End Sub
 End Class

@@ -58,6 +58,6 @@ Public Class LicenseWindow
     End Sub
     Private Sub Border_MouseDown(sender As Object, e As MouseButtonEventArgs)
         ' Enable dragging the window
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 End Class

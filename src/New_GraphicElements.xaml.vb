@@ -75,7 +75,7 @@ Public Class New_GraphicElements
     End Sub
     Private Sub Border_MouseDown(sender As Object, e As MouseButtonEventArgs)
         ' Enable dragging the window
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove()
     End Sub
     ''' <summary>
     ''' Marking the right click handled also keeps Border_MouseDown from calling DragMove for it.

@@ -21,7 +21,7 @@ Public Class Table_Align
     ''' move it.
     ''' </summary>
     Private Sub Grid_MouseDown(sender As Object, e As MouseButtonEventArgs)
-        Me.DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
     ''' <summary>

@@ -141,50 +141,48 @@ Public Class Unsplash
         ConfigureTls13()
 
         Try
-            Using client As New HttpClient()
-                Dim apiUrl As String
-                ' A blank query lists photos instead of searching, and that endpoint returns a bare
-                ' array.
+            Dim client As New HttpClient()
+            Dim apiUrl As String
+            ' A blank query lists photos instead of searching, and that endpoint returns a bare
+            ' array.
+            If String.IsNullOrWhiteSpace(query) Then
+                apiUrl = "https://api.unsplash.com/photos?per_page=30"
+            Else
+                apiUrl = $"https://api.unsplash.com/search/photos?query={Uri.EscapeDataString(query)}&per_page=30"
+            End If
+
+            client.DefaultRequestHeaders.Add("Authorization", "Client-ID " & UnsplashApiKey)
+
+            Dim response As HttpResponseMessage = Await client.GetAsync(apiUrl)
+            If response.IsSuccessStatusCode Then
+                Dim responseData As String = Await response.Content.ReadAsStringAsync()
+                Dim jsonArrayResponse As JArray
+
                 If String.IsNullOrWhiteSpace(query) Then
-                    apiUrl = "https://api.unsplash.com/photos?per_page=30"
+                    ' Parse response for random images (which is an array)
+                    jsonArrayResponse = Newtonsoft.Json.JsonConvert.DeserializeObject(Of JArray)(responseData)
                 Else
-                    apiUrl = $"https://api.unsplash.com/search/photos?query={Uri.EscapeDataString(query)}&per_page=30"
+                    ' Parse response for search results (which has "results" key)
+                    Dim jsonResponse As JObject = Newtonsoft.Json.JsonConvert.DeserializeObject(Of JObject)(responseData)
+                    ' Search responses wrap the array in a "results" property.
+                    jsonArrayResponse = jsonResponse("results").ToObject(Of JArray)()
                 End If
 
-                client.DefaultRequestHeaders.Add("Authorization", "Client-ID " & UnsplashApiKey)
+                For Each result As JObject In jsonArrayResponse
+                    ' A missing key gives Nothing here instead of an exception.
+                    Dim altDescription As String = result("alt_description")?.ToString()
+                    ' A photo without urls.thumb or an id throws, which ends the loop; photos
+                    ' already added are still returned.
+                    Dim urlThumbnail As String = result("urls")("thumb").ToString()
+                    Dim id As String = result("id").ToString()
+                    Dim imageSource As ImageSource = UrlToImageSource(urlThumbnail)
 
-                Using response As HttpResponseMessage = Await client.GetAsync(apiUrl)
-                    If response.IsSuccessStatusCode Then
-                        Dim responseData As String = Await response.Content.ReadAsStringAsync()
-                        Dim jsonArrayResponse As JArray
-
-                        If String.IsNullOrWhiteSpace(query) Then
-                            ' Parse response for random images (which is an array)
-                            jsonArrayResponse = Newtonsoft.Json.JsonConvert.DeserializeObject(Of JArray)(responseData)
-                        Else
-                            ' Parse response for search results (which has "results" key)
-                            Dim jsonResponse As JObject = Newtonsoft.Json.JsonConvert.DeserializeObject(Of JObject)(responseData)
-                            ' Search responses wrap the array in a "results" property.
-                            jsonArrayResponse = jsonResponse("results").ToObject(Of JArray)()
-                        End If
-
-                        For Each result As JObject In jsonArrayResponse
-                            ' A missing key gives Nothing here instead of an exception.
-                            Dim altDescription As String = result("alt_description")?.ToString()
-                            ' A photo without urls.thumb or an id throws, which ends the loop; photos
-                            ' already added are still returned.
-                            Dim urlThumbnail As String = result("urls")("thumb").ToString()
-                            Dim id As String = result("id").ToString()
-                            Dim imageSource As ImageSource = UrlToImageSource(urlThumbnail)
-
-                            results.Add(New UnsplashVM(altDescription, imageSource, id))
-                        Next
-                    Else
-                        ' Caught just below, so callers only see the empty collection.
-                        Throw New InvalidOperationException($"Error fetching data from Unsplash API: {response.StatusCode}")
-                    End If
-                End Using
-            End Using
+                    results.Add(New UnsplashVM(altDescription, imageSource, id))
+                Next
+            Else
+                ' Caught just below, so callers only see the empty collection.
+                Throw New InvalidOperationException($"Error fetching data from Unsplash API: {response.StatusCode}")
+            End If
         Catch ex As Exception
             Debug.WriteLine($"Unsplash API error: {ex.Message}{vbCrLf}{ex.StackTrace}")
         End Try
@@ -252,64 +250,62 @@ Public Class Unsplash
         Dim apiUrl As String = $"https://api.unsplash.com/photos/{objectId}"
         Dim apiKey As String = UnsplashApiKey
 
-        Using client As New HttpClient()
-            client.DefaultRequestHeaders.Add("Authorization", "Client-ID " & apiKey)
-            Try
-                Using response As HttpResponseMessage = Await client.GetAsync(apiUrl)
+        Dim client As New HttpClient()
+        client.DefaultRequestHeaders.Add("Authorization", "Client-ID " & apiKey)
+        Try
+            Dim response As HttpResponseMessage = Await client.GetAsync(apiUrl)
 
-                    If response.IsSuccessStatusCode Then
-                        Dim responseData As String = Await response.Content.ReadAsStringAsync()
-                        Dim jsonObjectResponse As JObject = Newtonsoft.Json.JsonConvert.DeserializeObject(Of JObject)(responseData)
-                        Dim imageUrl As String = jsonObjectResponse("urls")("raw").ToString()
+            If response.IsSuccessStatusCode Then
+                Dim responseData As String = Await response.Content.ReadAsStringAsync()
+                Dim jsonObjectResponse As JObject = Newtonsoft.Json.JsonConvert.DeserializeObject(Of JObject)(responseData)
+                Dim imageUrl As String = jsonObjectResponse("urls")("raw").ToString()
 
-                        Dim imageBytes As Byte() = Await client.GetByteArrayAsync(imageUrl)
-                        ' The fixed name means each insert overwrites the previous file.
-                        Dim tempFilePath As String = Path.Combine(Path.GetTempPath(), "UnsplashImage.jpg")
-                        File.WriteAllBytes(tempFilePath, imageBytes)
+                Dim imageBytes As Byte() = Await client.GetByteArrayAsync(imageUrl)
+                ' The fixed name means each insert overwrites the previous file.
+                Dim tempFilePath As String = Path.Combine(Path.GetTempPath(), "UnsplashImage.jpg")
+                File.WriteAllBytes(tempFilePath, imageBytes)
 
-                        ' Image.FromFile locks the file until it is disposed, so the delete has to come
-                        ' after End Using.
-                        Using img As System.Drawing.Image = System.Drawing.Image.FromFile(tempFilePath)
-                            ' This needs an active window with a slide selected; otherwise the error
-                            ' message is shown.
-                            Dim slide As Microsoft.Office.Interop.PowerPoint.Slide = targetPresentation.Slides(_pptApp.ActiveWindow.Selection.SlideRange.SlideIndex)
+                ' Image.FromFile locks the file until it is disposed, so the delete has to come
+                ' after End Using.
+                Using img As System.Drawing.Image = System.Drawing.Image.FromFile(tempFilePath)
+                    ' This needs an active window with a slide selected; otherwise the error
+                    ' message is shown.
+                    Dim slide As Microsoft.Office.Interop.PowerPoint.Slide = targetPresentation.Slides(_pptApp.ActiveWindow.Selection.SlideRange.SlideIndex)
 
-                            ' Get slide dimensions
-                            Dim slideWidth As Single = targetPresentation.PageSetup.SlideWidth
-                            Dim slideHeight As Single = targetPresentation.PageSetup.SlideHeight
+                    ' Get slide dimensions
+                    Dim slideWidth As Single = targetPresentation.PageSetup.SlideWidth
+                    Dim slideHeight As Single = targetPresentation.PageSetup.SlideHeight
 
-                            ' Calculate appropriate width for the image (e.g., 75% of slide width)
-                            Dim targetWidth As Single = slideWidth * 0.75
+                    ' Calculate appropriate width for the image (e.g., 75% of slide width)
+                    Dim targetWidth As Single = slideWidth * 0.75
 
-                            ' Add the image to the slide
-                            Dim shape As Microsoft.Office.Interop.PowerPoint.Shape = slide.Shapes.AddPicture(tempFilePath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoCTrue, 0, 0, -1, -1)
+                    ' Add the image to the slide
+                    Dim shape As Microsoft.Office.Interop.PowerPoint.Shape = slide.Shapes.AddPicture(tempFilePath, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoTriState.msoCTrue, 0, 0, -1, -1)
 
-                            ' Resize the shape while maintaining aspect ratio
-                            shape.LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
-                            ' Example: on a slide 960 wide the target is 720; a 4000×3000 photo has ratio
-                            ' 0.75, giving a height of 540.
-                            Dim aspectRatio As Double = shape.Height / shape.Width
-                            shape.Width = targetWidth
-                            shape.Height = targetWidth * aspectRatio
+                    ' Resize the shape while maintaining aspect ratio
+                    shape.LockAspectRatio = Microsoft.Office.Core.MsoTriState.msoTrue
+                    ' Example: on a slide 960 wide the target is 720; a 4000×3000 photo has ratio
+                    ' 0.75, giving a height of 540.
+                    Dim aspectRatio As Double = shape.Height / shape.Width
+                    shape.Width = targetWidth
+                    shape.Height = targetWidth * aspectRatio
 
-                            ' Center the image on the slide
-                            shape.Left = (slideWidth - shape.Width) / 2
-                            ' With a 960×540 slide and a 720×540 picture, Left is 120 and Top is 0.
-                            shape.Top = (slideHeight - shape.Height) / 2
-                        End Using
-
-                        If File.Exists(tempFilePath) Then
-                            File.Delete(tempFilePath)
-                        End If
-                    Else
-                        MsgBox($"Error fetching image from Unsplash API: {response.StatusCode}")
-                    End If
+                    ' Center the image on the slide
+                    shape.Left = (slideWidth - shape.Width) / 2
+                    ' With a 960×540 slide and a 720×540 picture, Left is 120 and Top is 0.
+                    shape.Top = (slideHeight - shape.Height) / 2
                 End Using
 
-            Catch ex As Exception
-                MsgBox($"Error inserting Unsplash object: {ex.Message}")
-            End Try
-        End Using
+                If File.Exists(tempFilePath) Then
+                    File.Delete(tempFilePath)
+                End If
+            Else
+                MsgBox($"Error fetching image from Unsplash API: {response.StatusCode}")
+            End If
+
+        Catch ex As Exception
+            MsgBox($"Error inserting Unsplash object: {ex.Message}")
+        End Try
     End Function
 
 End Class

@@ -160,7 +160,7 @@ Partial Public Class UserInfoUI
     ''' The window has no title bar, so dragging the border is the only way to move it.
     ''' </summary>
     Private Sub Border_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-        Me.DragMove()
+        If e.LeftButton = Input.MouseButtonState.Pressed Then Me.DragMove()
     End Sub
 
     ''' <summary>

@@ -522,7 +522,7 @@ Class TableHeatMap_Generator
     End Sub
 
     Private Sub Border_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-        DragMove()
+        If e.LeftButton = Input.MouseButtonState.Pressed Then DragMove()
     End Sub
 
     Private Sub Apply2_Click(sender As Object, e As RoutedEventArgs) Handles Apply2.Click

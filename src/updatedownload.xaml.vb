@@ -124,7 +124,7 @@ Partial Public Class UpdateDownload
     End Function
 
     Private Sub Border_MouseDown(sender As Object, e As MouseButtonEventArgs)
-        DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then DragMove()
     End Sub
 
     Private Sub Remind_Click(sender As Object, e As RoutedEventArgs)

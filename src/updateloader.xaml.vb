@@ -3,7 +3,7 @@ Imports System.Windows.Input
 
 Public Class UpdateLoader
     Private Sub Grid_MouseDown(sender As Object, e As MouseButtonEventArgs)
-        DragMove()
+        If e.LeftButton = MouseButtonState.Pressed Then DragMove()
     End Sub
 
     Private Sub CloseBtn_Click(sender As Object, e As RoutedEventArgs) Handles CloseBtn.Click
