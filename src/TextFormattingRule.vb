@@ -311,10 +311,9 @@ Public Class TextFormattingRule
     Public Function HasLeadingSpaces(shape As PowerPoint.Shape) As Boolean
         If shape.HasTextFrame AndAlso shape.TextFrame2.HasText Then
             Dim fullText As String = shape.TextFrame2.TextRange.Text
-            ' Without RegexOptions.Multiline, ^ anchors only at the start of the whole text, so
-            ' only the first paragraph is tested here, while the match and fix routines look at
-            ' every paragraph.
-            Return Regex.IsMatch(fullText, "^ +")
+            ' Paragraphs are separated by vbCr, so spaces at the start of the text or after a
+            ' vbCr are tested, as the match and fix routines look at every paragraph.
+            Return Regex.IsMatch(fullText, "(^|\r) +")
         End If
         Return False
     End Function
@@ -554,10 +553,11 @@ Public Class TextFormattingRule
             ' Fix all double spaces using regex replacement
             Dim fullText = cellShape.TextFrame.TextRange.Text
             ' Collapses every run lying between two non-space characters anywhere in the cell,
-            ' whatever position was reported; runs at the start or end of the text stay. The whole
-            ' text is written back in one assignment.
-            Dim fixedText = Regex.Replace(fullText, "(?<=\S) {2,}(?=\S)", " ")
-            cellShape.TextFrame.TextRange.Text = fixedText
+            ' whatever position was reported; runs at the start or end of the text stay. Each run
+            ' is replaced where it stands, from the last back, so the formatting around it stays.
+            For Each m As Match In Regex.Matches(fullText, "(?<=\S) {2,}(?=\S)").Cast(Of Match)().Reverse()
+                cellShape.TextFrame.TextRange.Characters(m.Index + 1, m.Length).Text = " "
+            Next
         Catch ex As Exception
         End Try
     End Sub
@@ -726,9 +726,15 @@ Public Class TextFormattingRule
             ' overwrites an earlier one.
             If layoutHeadingFont IsNot Nothing AndAlso layoutBodyFont IsNot Nothing Then Exit For
         Next
+        ' A layout without a body placeholder, such as title only, takes the master's body font.
+        If layoutBodyFont Is Nothing Then
+            For Each shape In slide.Master.Shapes
+                If shape.Type = MsoShapeType.msoPlaceholder AndAlso shape.PlaceholderFormat.Type = PowerPoint.PpPlaceholderType.ppPlaceholderBody Then layoutBodyFont = shape.TextFrame2.TextRange.Font.Name
+            Next
+        End If
 
         ' Names are cut at the first "(" and lowercased, so "Arial (Headings)" becomes "arial". A
-        ' layout without a title or body placeholder leaves that font as "", which no non-blank
+        ' layout without a title placeholder leaves the heading font as "", which no non-blank
         ' cell font can equal.
         layoutHeadingFont = If(layoutHeadingFont, "").Split("("c)(0).Trim().ToLower()
         layoutBodyFont = If(layoutBodyFont, "").Split("("c)(0).Trim().ToLower()
@@ -807,6 +813,12 @@ Public Class TextFormattingRule
 
                 If layoutHeadingFont IsNot Nothing AndAlso layoutBodyFont IsNot Nothing Then Exit For
             Next
+            ' A layout without a body placeholder, such as title only, takes the master's body font.
+            If layoutBodyFont Is Nothing Then
+                For Each shape In slide.Master.Shapes
+                    If shape.Type = MsoShapeType.msoPlaceholder AndAlso shape.PlaceholderFormat.Type = PowerPoint.PpPlaceholderType.ppPlaceholderBody Then layoutBodyFont = shape.TextFrame2.TextRange.Font.Name
+                Next
+            End If
 
             layoutHeadingFont = If(layoutHeadingFont, "").Split("("c)(0).Trim().ToLower()
             layoutBodyFont = If(layoutBodyFont, "").Split("("c)(0).Trim().ToLower()

@@ -86,10 +86,12 @@ Public Class FormattingRuleTests
         Dim box = slide.Shapes.AddTextbox(MsoTextOrientation.msoTextOrientationHorizontal, 50, 50, 300, 40)
         box.TextFrame.TextRange.Text = "One space" & vbCr & "Two"
         Assert.False(rule.HasDoubleSpaces(box))
+        Assert.False(rule.HasLeadingSpaces(box))
         Assert.Empty(rule.GetLeadingSpaceMatches(box))
 
         box.TextFrame.TextRange.Text = "One  space" & vbCr & "  Two"
         Assert.True(rule.HasDoubleSpaces(box))
+        Assert.True(rule.HasLeadingSpaces(box))
         rule.FixDoubleSpaceAt(box, rule.GetDoubleSpaceMatches(box).Single().Item2 + 1)
         Assert.False(rule.HasDoubleSpaces(box))
         Assert.Single(rule.GetLeadingSpaceMatches(box))
@@ -118,6 +120,30 @@ Public Class FormattingRuleTests
         rule.FixLeadingSpacestable(cell2)
         Assert.Empty(rule.GetDoubleSpaceMatchesInTable(table))
         Assert.Empty(rule.GetLeadingSpaceMatchesInTable(table))
+    End Sub
+
+    <Fact>
+    Public Sub TextRule_TableCellDoubleSpaceFix_KeepsEachParagraphsFormat()
+        Dim slide = NewSlide(PpSlideLayout.ppLayoutBlank)
+        Dim cell = slide.Shapes.AddTable(1, 1).Table.Cell(1, 1).Shape
+        cell.TextFrame.TextRange.Text = "Bold  head" & vbCr & "plain  body"
+        cell.TextFrame.TextRange.Paragraphs(1).Font.Bold = MsoTriState.msoTrue
+        Call New TextFormattingRule(Nothing).FixDoubleSpaceAt(cell)
+        Assert.Equal("Bold head" & vbCr & "plain body", cell.TextFrame.TextRange.Text)
+        Assert.Equal(MsoTriState.msoTrue, cell.TextFrame.TextRange.Paragraphs(1).Font.Bold)
+        Assert.Equal(MsoTriState.msoFalse, cell.TextFrame.TextRange.Paragraphs(2).Font.Bold)
+    End Sub
+
+    ' A title-only layout has no body placeholder: table text in the master's body font passes.
+    <Fact>
+    Public Sub TextRule_TableOnTitleOnlySlide_TakesTheMastersBodyFont()
+        Dim slide = NewSlide(PpSlideLayout.ppLayoutTitleOnly)
+        Placeholder(slide.CustomLayout.Shapes, PpPlaceholderType.ppPlaceholderTitle).TextFrame2.TextRange.Font.Name = "Arial"
+        Dim table = slide.Shapes.AddTable(1, 1)
+        table.Table.Cell(1, 1).Shape.TextFrame.TextRange.Text = "Body text"
+        Dim bodyFont As String = Nothing
+        Assert.Empty(New TextFormattingRule(Nothing).GetIncorrectFontMatchesInTable(table, bodyFont))
+        Assert.Equal("calibri", bodyFont)
     End Sub
 
     <Fact>
