@@ -13,8 +13,8 @@ Public Class AddInChecker
     Private Shared ReadOnly appData As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
     Private Shared ReadOnly installerUrl As String = ""
     Private Shared ReadOnly initialFolder As String = appData & "\Wellelin Inc"
-    Private Shared ReadOnly zipPath As String = "C:\Users\SampleUser\Desktop"
-    Private Shared ReadOnly extractPath As String = "C:\Users\SampleUser\Desktop"
+    Private Shared ReadOnly zipPath As String = Path.Combine(Path.GetTempPath(), "Addin_Setup.zip")
+    Private Shared ReadOnly extractPath As String = Path.Combine(Path.GetTempPath(), "Addin_Setup")
     Private Shared ReadOnly installerExeName As String = "ObsaVia_Addin_Setupv2.exe"
 
     Public Shared Function CheckForUpdates() As String
@@ -72,8 +72,8 @@ Public Class AddInChecker
 
             Dim uninstallRegistryKey As RegistryKey = Registry.LocalMachine.OpenSubKey(uninstallKey)
 
-            'Check for 32-bit key on 64-bit systems
-            If uninstallRegistryKey Is Nothing Then
+            'Check for 32-bit key on 64-bit systems, also when the main key does not list the application
+            If uninstallRegistryKey Is Nothing OrElse Not uninstallRegistryKey.GetSubKeyNames().Any(Function(n) appName.Equals(uninstallRegistryKey.OpenSubKey(n).GetValue("DisplayName", String.Empty).ToString(), StringComparison.OrdinalIgnoreCase)) Then
                 uninstallRegistryKey = Registry.LocalMachine.OpenSubKey(wow6432Key)
             End If
 
@@ -86,7 +86,10 @@ Public Class AddInChecker
                         Dim uninstallString As String = appRegistryKey.GetValue("UninstallString", String.Empty).ToString()
 
                         If Not String.IsNullOrEmpty(uninstallString) Then
-                            Process.Start(uninstallString)
+                            ' The string is a command line: the program, quoted or not, then its arguments.
+                            Dim programEnd As Integer = If(uninstallString.StartsWith(""""), uninstallString.IndexOf(""""c, 1) + 1, uninstallString.IndexOf(" "c))
+                            If programEnd <= 0 OrElse File.Exists(uninstallString) Then programEnd = uninstallString.Length
+                            Process.Start(uninstallString.Substring(0, programEnd).Trim(""""c), uninstallString.Substring(programEnd).Trim())
                             MessageBox.Show("Uninstallation started successfully.")
                         End If
 

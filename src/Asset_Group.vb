@@ -52,8 +52,7 @@ Module Asset_Group
             End If
 
         Catch ex As Exception
-            ' Errors go only to the debug output; the user sees nothing.
-            System.Diagnostics.Debug.WriteLine("Error: " & ex.Message)
+            MessageBox.Show("Failed to open the template: " & ex.Message, "Error", MessageBoxButton.OK, MessageBoxImage.Error)
         End Try
     End Sub
 
@@ -99,7 +98,7 @@ Module Asset_Group
 
             If taskPane.Visible Then
                 'Restore the width to the desired value if needed
-                taskPane.Width = GetScaledWidth() ' Adjust width based on scaling
+                taskPane.Width = GetScaledWidthLayoutTools() ' Adjust width based on scaling
             End If
         Else
             'Create a NewObject CustomTaskPane for the active presentation

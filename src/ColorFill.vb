@@ -187,7 +187,6 @@ Public Class ColorFill
     End Sub
 
     Public Sub No_Outline()
-        Dim pptApp As PowerPoint.Application = New PowerPoint.Application()
         Dim pptSel As PowerPoint.Selection
 
         pptSel = pptApp.ActiveWindow.Selection

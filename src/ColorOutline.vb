@@ -65,14 +65,14 @@ Public Class ColorOutline
                         End With
                     Else
                         With sdrawing
-                            ' Only visibility changes, so weight, dash style and color remain
-                            ' stored on the line.
-                            .Line.Visible = Office.MsoTriState.msoFalse
                             'keep size and position for groups
                             Dim _apWidth As Single = .Width
                             Dim _apHeight As Single = .Height
                             Dim _apLeft As Single = .Left
                             Dim _apTop As Single = .Top
+                            ' Only visibility changes, so weight, dash style and color remain
+                            ' stored on the line.
+                            .Line.Visible = Office.MsoTriState.msoFalse
                             With sdrawing
                                 .Left = _apLeft
                                 .Top = _apTop

@@ -428,7 +428,7 @@ Module InternalModule
                 ' dragged fully onto the slide stays.
                 With slide.Shapes(Each_shape)
                     ' Implement check for sticker shapes
-                    If (.Fill.ForeColor.RGB = yellow OrElse .Fill.ForeColor.RGB = blue OrElse .Fill.ForeColor.RGB = grey OrElse .Fill.ForeColor.RGB = coral OrElse .Fill.ForeColor.RGB = ptgreen OrElse .Fill.ForeColor.RGB = ptred OrElse .Fill.ForeColor.RGB = white) _
+                    If (.Fill.ForeColor.RGB = yellow OrElse .Fill.ForeColor.RGB = blue OrElse .Fill.ForeColor.RGB = grey OrElse .Fill.ForeColor.RGB = coral OrElse .Fill.ForeColor.RGB = ptgreen OrElse .Fill.ForeColor.RGB = ptorange OrElse .Fill.ForeColor.RGB = ptred OrElse .Fill.ForeColor.RGB = white) _
                             AndAlso (.Left < 0 Or .Left + .Width > SlideWidth Or .Top < 0 Or .Top + .Height > SlideHeight) Then
                         .Delete()
                     End If
@@ -462,7 +462,7 @@ Module InternalModule
             For Each_shp = sld.Shapes.Count To 1 Step -1
                 With sld.Shapes(Each_shp)
                     ' Delete all stickers
-                    If (.Fill.ForeColor.RGB = yellow OrElse .Fill.ForeColor.RGB = blue OrElse .Fill.ForeColor.RGB = grey OrElse .Fill.ForeColor.RGB = coral OrElse .Fill.ForeColor.RGB = ptgreen OrElse .Fill.ForeColor.RGB = ptred OrElse .Fill.ForeColor.RGB = white) _
+                    If (.Fill.ForeColor.RGB = yellow OrElse .Fill.ForeColor.RGB = blue OrElse .Fill.ForeColor.RGB = grey OrElse .Fill.ForeColor.RGB = coral OrElse .Fill.ForeColor.RGB = ptgreen OrElse .Fill.ForeColor.RGB = ptorange OrElse .Fill.ForeColor.RGB = ptred OrElse .Fill.ForeColor.RGB = white) _
                            AndAlso (.Left < 0 Or .Left + .Width > SlideWidth Or .Top < 0 Or .Top + .Height > SlideHeight) Then
                         .Delete()
                     End If

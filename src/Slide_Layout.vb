@@ -109,7 +109,7 @@ Module Slide_Layout
                 Dim userInput As String = InputBox("Enter curve value from 0.00 (sharp) to 1 (fully rounded):", "Set Consistent Curve")
                 Dim userValue As Single
 
-                If Single.TryParse(userInput, userValue) AndAlso userValue >= 0 AndAlso userValue <= 255 Then
+                If Single.TryParse(userInput, userValue) AndAlso userValue >= 0 AndAlso userValue <= 1 Then
                     ' Find smallest shape size asynchronously
                     Dim smallestDim As Single = Await GetSmallestShapeMinDimensionAsync(shapes)
 
@@ -133,13 +133,13 @@ Module Slide_Layout
 
                             ' Apply the final curvature value
                             Dim finalCurveValue As Single = userValue * scaleFactor
-                            finalCurveValue = Math.Max(0.0F, Math.Min(255.0F, finalCurveValue))
+                            finalCurveValue = Math.Max(0.0F, Math.Min(1.0F, finalCurveValue))
                             shape.Adjustments(1) = finalCurveValue
                             appliedCount += 1
                         End If
                     Next
                 Else
-                    MsgBox("Invalid input. Please enter a value from 0 to 255.", MsgBoxStyle.Exclamation)
+                    MsgBox("Invalid input. Please enter a value from 0 to 1.", MsgBoxStyle.Exclamation)
                 End If
             End If
 

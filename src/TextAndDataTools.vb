@@ -20,7 +20,7 @@ Module TextAndDataTools
         objApp = New Microsoft.Office.Interop.PowerPoint.Application()
         objSlide = objApp.ActiveWindow.View.Slide
 
-        If objApp.ActiveWindow.Selection.Type = PowerPoint.PpSelectionType.ppSelectionShapes And objApp.ActiveWindow.Selection.ShapeRange.Count >= 2 Then
+        If objApp.ActiveWindow.Selection.Type = PowerPoint.PpSelectionType.ppSelectionShapes AndAlso objApp.ActiveWindow.Selection.ShapeRange.Count >= 2 Then
             ' The last shape in the selection is the hub. Every other selected shape gets an elbow
             ' connector running from its connection site 1 to site 3 of the hub.
             objLastShape = objApp.ActiveWindow.Selection.ShapeRange.Item(objApp.ActiveWindow.Selection.ShapeRange.Count)
@@ -199,8 +199,8 @@ Module TextAndDataTools
                 If firstTextBox IsNot Nothing Then
                     With firstTextBox.TextFrame.TextRange
                         ' combinedText already starts with a line break. Merging "A", "B" and "C"
-                        ' therefore gives "A", a blank line, "B", "C".
-                        .Text &= vbCrLf & combinedText
+                        ' therefore gives "A", "B", "C".
+                        .Text &= combinedText
                     End With
                 Else
                     MsgBox("No textboxes found in the selection.", MsgBoxStyle.Exclamation, "Merge Text")
@@ -301,6 +301,7 @@ Module TextAndDataTools
             End If
 
         Catch ex As Exception
+            MessageBox.Show("The user manual could not be downloaded: " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Close goes through the window's Dispatcher so it runs on the thread that owns the
             ' window.

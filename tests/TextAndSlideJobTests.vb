@@ -60,7 +60,7 @@ Public Class TextAndSlideJobTests
         slide.Shapes.Range({a.Name, b.Name, c.Name}).Select()
         TextAndDataTools.Mergetext()
         Assert.Equal(1, slide.Shapes.Count)
-        Assert.Equal({"A", "", "B", "C"}, a.TextFrame.TextRange.Paragraphs().Cast(Of PowerPoint.TextRange)().Select(Function(p) p.Text.TrimEnd(vbCr(0))))
+        Assert.Equal({"A", "B", "C"}, a.TextFrame.TextRange.Paragraphs().Cast(Of PowerPoint.TextRange)().Select(Function(p) p.Text.TrimEnd(vbCr(0))))
     End Sub
 
     <Fact>
