@@ -86,12 +86,10 @@ Public Class FormattingRuleTests
         Dim box = slide.Shapes.AddTextbox(MsoTextOrientation.msoTextOrientationHorizontal, 50, 50, 300, 40)
         box.TextFrame.TextRange.Text = "One space" & vbCr & "Two"
         Assert.False(rule.HasDoubleSpaces(box))
-        Assert.False(rule.HasLeadingSpaces(box))
         Assert.Empty(rule.GetLeadingSpaceMatches(box))
 
         box.TextFrame.TextRange.Text = "One  space" & vbCr & "  Two"
         Assert.True(rule.HasDoubleSpaces(box))
-        Assert.True(rule.HasLeadingSpaces(box))
         rule.FixDoubleSpaceAt(box, rule.GetDoubleSpaceMatches(box).Single().Item2 + 1)
         Assert.False(rule.HasDoubleSpaces(box))
         Assert.Single(rule.GetLeadingSpaceMatches(box))
