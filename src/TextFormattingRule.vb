@@ -727,11 +727,7 @@ Public Class TextFormattingRule
             If layoutHeadingFont IsNot Nothing AndAlso layoutBodyFont IsNot Nothing Then Exit For
         Next
         ' A layout without a body placeholder, such as title only, takes the master's body font.
-        If layoutBodyFont Is Nothing Then
-            For Each shape In slide.Master.Shapes
-                If shape.Type = MsoShapeType.msoPlaceholder AndAlso shape.PlaceholderFormat.Type = PowerPoint.PpPlaceholderType.ppPlaceholderBody Then layoutBodyFont = shape.TextFrame2.TextRange.Font.Name
-            Next
-        End If
+        If layoutBodyFont Is Nothing Then layoutBodyFont = MasterBodyFont(slide)
 
         ' Names are cut at the first "(" and lowercased, so "Arial (Headings)" becomes "arial". A
         ' layout without a title placeholder leaves the heading font as "", which no non-blank
@@ -814,11 +810,7 @@ Public Class TextFormattingRule
                 If layoutHeadingFont IsNot Nothing AndAlso layoutBodyFont IsNot Nothing Then Exit For
             Next
             ' A layout without a body placeholder, such as title only, takes the master's body font.
-            If layoutBodyFont Is Nothing Then
-                For Each shape In slide.Master.Shapes
-                    If shape.Type = MsoShapeType.msoPlaceholder AndAlso shape.PlaceholderFormat.Type = PowerPoint.PpPlaceholderType.ppPlaceholderBody Then layoutBodyFont = shape.TextFrame2.TextRange.Font.Name
-                Next
-            End If
+            If layoutBodyFont Is Nothing Then layoutBodyFont = MasterBodyFont(slide)
 
             layoutHeadingFont = If(layoutHeadingFont, "").Split("("c)(0).Trim().ToLower()
             layoutBodyFont = If(layoutBodyFont, "").Split("("c)(0).Trim().ToLower()
@@ -870,6 +862,14 @@ Public Class TextFormattingRule
         End If
         Return mismatches
     End Function
+    ' The font of the slide master's body placeholder, or Nothing when it has none.
+    Private Function MasterBodyFont(slide As Slide) As String
+        For Each shape In slide.Master.Shapes
+            If shape.Type = MsoShapeType.msoPlaceholder AndAlso shape.PlaceholderFormat.Type = PowerPoint.PpPlaceholderType.ppPlaceholderBody Then Return shape.TextFrame2.TextRange.Font.Name
+        Next
+        Return Nothing
+    End Function
+
     Private Function IsFontMatching(actualFont As String, headingFont As String, bodyFont As String) As Boolean
         ' A blank font name counts as a match, so it is never reported.
         If String.IsNullOrWhiteSpace(actualFont) Then Return True
