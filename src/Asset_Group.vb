@@ -52,7 +52,7 @@ Module Asset_Group
             End If
 
         Catch ex As Exception
-            MessageBox.Show("Failed to open the template: " & ex.Message, "Error", MessageBoxButton.OK, MessageBoxImage.Error)
+            MsgBox("Failed to open the template: " & ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 

@@ -1,4 +1,4 @@
-' Other_Tools jobs: Decompose Table on a stand-in table, Send Bug through the SMTP stand-in; the OCR image clean-up.
+' Other_Tools jobs: Decompose Table on a stand-in table, Send Bug through the SMTP stand-in, Template; the OCR image clean-up.
 Public Class OtherToolsTests
     <Fact>
     Public Sub DecomposedTable_PutsOneShapePerCellAtItsBounds_AndRemovesTheTable()
@@ -57,6 +57,25 @@ Public Class OtherToolsTests
         Finally
             server.Stop()
         End Try
+    End Sub
+
+    ' Any licence group but CustomClient opens a new presentation from the embedded template.
+    <Fact>
+    Public Sub Template_OpensTheEmbeddedTemplate()
+        Start()
+        groupClient = "Premium"
+        Dim before = Globals.ThisAddIn.Application.Presentations.Count
+
+        Other_Tools.TemplateAsync()
+
+        Dim presentations = Globals.ThisAddIn.Application.Presentations
+        Assert.Equal(before + 1, presentations.Count)
+        Dim opened = presentations(presentations.Count)
+        Assert.Same(opened, Globals.ThisAddIn.Application.ActivePresentation)
+        Using embedded = GetType(Asset_Group).Assembly.GetManifestResourceStream("SelroTro.Wellelin_New_Template.potx"), copy As New IO.MemoryStream()
+            embedded.CopyTo(copy)
+            Assert.Equal(copy.ToArray(), IO.File.ReadAllBytes(opened.FullName))
+        End Using
     End Sub
 
     ' Dark text on a light ground comes out as black on white, pixel for pixel.
