@@ -84,16 +84,16 @@ Partial Public Class FormattingTaskPane
             End If
 
             'Main Loop
-            For slideNumber As Integer = 1 To selectedSlideRange.Count
-                Dim currentSlide = selectedSlideRange(slideNumber)
+            For selectionIndex As Integer = 1 To selectedSlideRange.Count
+                Dim currentSlide = selectedSlideRange(selectionIndex)
                 ' Slides without a custom layout get no panel at all, and they do not set
                 ' anythingMismatched.
-                Dim slidesheet As CustomLayout = currentSlide.CustomLayout
-                If slidesheet Is Nothing Then Continue For
+                Dim slideLayout As CustomLayout = currentSlide.CustomLayout
+                If slideLayout Is Nothing Then Continue For
 
                 'Title Format (font check)
                 Dim masterTitlePlaceholder As Shape = Nothing
-                For Each layoutShape As Shape In slidesheet.Shapes
+                For Each layoutShape As Shape In slideLayout.Shapes
                     If layoutShape.Type = MsoShapeType.msoPlaceholder Then
                         If layoutShape.PlaceholderFormat.Type = PowerPoint.PpPlaceholderType.ppPlaceholderTitle Then
                             masterTitlePlaceholder = layoutShape
@@ -104,7 +104,7 @@ Partial Public Class FormattingTaskPane
 
                 ' Fallback: Look for any shape with "title" in the name, maybe a text box maybe placeholder
                 If masterTitlePlaceholder Is Nothing Then
-                    For Each layoutShape As Shape In slidesheet.Shapes
+                    For Each layoutShape As Shape In slideLayout.Shapes
                         If layoutShape.Name.ToLower().Contains("title") Then
                             If layoutShape.Type = MsoShapeType.msoPlaceholder Or layoutShape.Type = MsoShapeType.msoTextBox Then
                                 ' Check if it has text
@@ -121,7 +121,7 @@ Partial Public Class FormattingTaskPane
                 ' search nor the name fallback matched, and it is passed as is.
                 Dim TitleFormatRule As New TitleFormattingRule(masterTitlePlaceholder)
 
-                Dim titleFormatStackPanel As New StackPanel() With {.Margin = New Thickness(0, 0, 5, 0)}
+                Dim slideCard As New StackPanel() With {.Margin = New Thickness(0, 0, 5, 0)}
 
                 ' This is to label the header with the slide number
                 Dim headerPanel As New StackPanel() With {
@@ -279,17 +279,17 @@ Partial Public Class FormattingTaskPane
                                     For Each doubleSpaceData In tableDoubleSpaceMatches
                                         ' Item1 of the tuple is not read here. The locals are
                                         ' declared inside the loop body, so each checkbox's
-                                        ' lambdas capture their own row and column.
-                                        Dim currentTable As Shape = doubleSpaceData.Item2
+                                        ' lambdas capture their own cell and position.
+                                        Dim currentCell As Shape = doubleSpaceData.Item2
                                         Dim currentText As String = doubleSpaceData.Item3
-                                        Dim currentRow As Integer = doubleSpaceData.Item4
-                                        Dim currentColumn As Integer = doubleSpaceData.Item5
+                                        Dim currentCharIndex As Integer = doubleSpaceData.Item4
+                                        Dim currentLength As Integer = doubleSpaceData.Item5
 
                                         AddCheckbox(allIssuesPanel,
                                                      $"Double Spaces in Table ({currentText})",
                                                      checkboxActions,
-                                                     Sub() currentTable.CheckboxChecked(currentRow, currentColumn),
-                                                     Sub() currentTable.CheckboxUnchecked(currentRow, currentColumn),
+                                                     Sub() currentCell.CheckboxChecked(currentCharIndex, currentLength),
+                                                     Sub() currentCell.CheckboxUnchecked(currentCharIndex, currentLength),
                                                      AddressOf TextFormatRule.ClearDoubleSpaceBoxesInTable,
                                                      False)
                                     Next
@@ -305,15 +305,15 @@ Partial Public Class FormattingTaskPane
 
                                     For Each leadingSpaceData In leadingSpaceMatches
                                         ' Extract variables from the tuple
-                                        Dim sqTable As Shape = leadingSpaceData.Item1
-                                        Dim currentTable As Shape = leadingSpaceData.Item2
+                                        Dim currentTable As Shape = leadingSpaceData.Item1
+                                        Dim currentCell As Shape = leadingSpaceData.Item2
                                         Dim currentText As String = leadingSpaceData.Item3
-                                        Dim currentRow As Integer = leadingSpaceData.Item4
-                                        Dim currentColumn As Integer = leadingSpaceData.Item5
+                                        Dim currentCharIndex As Integer = leadingSpaceData.Item4
+                                        Dim currentLength As Integer = leadingSpaceData.Item5
 
                                         AddCheckbox(allIssuesPanel, $"Leading Spaces in Table ({currentText})", checkboxActions,
-                                                    Sub() currentTable.CheckboxChecked(currentRow, currentColumn),
-                                                    Sub() currentTable.CheckboxUnchecked(currentRow, currentColumn),
+                                                    Sub() currentCell.CheckboxChecked(currentCharIndex, currentLength),
+                                                    Sub() currentCell.CheckboxUnchecked(currentCharIndex, currentLength),
                                                     AddressOf TextFormatRule.ClearLeadingSpaceBoxesInTable,
                                                     False)
                                     Next
@@ -326,18 +326,18 @@ Partial Public Class FormattingTaskPane
                                 ' This one variable is passed to the table font check and captured
                                 ' by every checkbox in the loop below. Each box therefore sees its
                                 ' value at click time, not a separate value per match.
-                                Dim currentText As String = ""
-                                Dim incorrectFontMatches = TextFormatRule.GetIncorrectFontMatchesInTable(sh, currentText)
+                                Dim bodyFont As String = ""
+                                Dim incorrectFontMatches = TextFormatRule.GetIncorrectFontMatchesInTable(sh, bodyFont)
 
                                 If incorrectFontMatches.Count > 0 Then
                                     hasIssues = True
 
                                     For Each fontData In incorrectFontMatches
-                                        Dim currentTable As Shape = fontData.Item2
-                                        Dim fontName As String = fontData.Item5
+                                        Dim currentCell As Shape = fontData.Item2
+                                        Dim displayText As String = fontData.Item5
 
-                                        AddCheckbox(allIssuesPanel, $"Font mismatch in table: ({fontName})", checkboxActions,
-                                                    Sub() currentTable.CheckboxChecked(currentText),
+                                        AddCheckbox(allIssuesPanel, $"Font mismatch in table: ({displayText})", checkboxActions,
+                                                    Sub() currentCell.CheckboxChecked(bodyFont),
                                                     Nothing, Nothing, False)
                                     Next
                                 End If
@@ -348,22 +348,22 @@ Partial Public Class FormattingTaskPane
                         If SafeHasChart(sh) Then
                             If sh.HasChart Then
 
-                                ' The chart checkboxes share currentText the same way. sh is the
+                                ' The chart checkboxes share bodyFont the same way. sh is the
                                 ' For Each variable, which a VB lambda captures per iteration, so
                                 ' each box targets its own chart shape.
-                                Dim currentText As String = "" ' reset the string for the text box
+                                Dim bodyFont As String = "" ' reset the string for the text box
 
                                 ' Font Mismatch
-                                Dim fontMismatches = TextFormatRule.GetFontMismatchesInChart(sh, currentText)
+                                Dim fontMismatches = TextFormatRule.GetFontMismatchesInChart(sh, bodyFont)
                                 If fontMismatches.Count > 0 Then
                                     hasIssues = True
 
                                     For Each match In fontMismatches
-                                        Dim object1 As String = match.Item1
-                                        Dim object2 As String = match.Item2
+                                        Dim element As String = match.Item1
+                                        Dim fontName As String = match.Item2
 
-                                        AddCheckbox(allIssuesPanel, $"Font mismatch in chart ({object1}: {object2})", checkboxActions,
-                                                    Sub() sh.Chart_Fix_or_Check(currentText),
+                                        AddCheckbox(allIssuesPanel, $"Font mismatch in chart ({element}: {fontName})", checkboxActions,
+                                                    Sub() sh.Chart_Fix_or_Check(bodyFont),
                                                     Nothing, Nothing, False)
                                     Next
                                 End If ' End Mismatch font
@@ -389,7 +389,7 @@ Partial Public Class FormattingTaskPane
                                         ' Extract variables from the tuple
                                         Dim currentText As String = doubleSpaceData.Item1
                                         Dim currentStartIndex As Integer = doubleSpaceData.Item2
-                                        Dim currentIndex As Integer = doubleSpaceData.Item3
+                                        Dim currentLength As Integer = doubleSpaceData.Item3
 
                                         ' Handle the issue
                                         AddCheckbox(allIssuesPanel, $"Double Spaces ({currentText})", checkboxActions,
@@ -413,15 +413,15 @@ Partial Public Class FormattingTaskPane
 
                                     For Each leadingSpaceData In leadingSpaceMatches
                                         ' Extract variables from the tuple
-                                        Dim currentTextRange As Shape = leadingSpaceData.Item1
+                                        Dim currentShape As Shape = leadingSpaceData.Item1
                                         Dim currentText As String = leadingSpaceData.Item2
                                         Dim currentStartIndex As Integer = leadingSpaceData.Item3
-                                        Dim currentEndIndex As Integer = leadingSpaceData.Item4
+                                        Dim currentLength As Integer = leadingSpaceData.Item4
 
                                         'This checks for manual double spacing to left sides of sentences
                                         AddCheckbox(allIssuesPanel, $"Leading Spaces ({currentText})", checkboxActions,
-                                        Sub() currentTextRange.CheckboxChecked(currentStartIndex, currentEndIndex),
-                                        Sub() currentTextRange.CheckboxUnchecked(currentStartIndex, currentEndIndex),
+                                        Sub() currentShape.CheckboxChecked(currentStartIndex, currentLength),
+                                        Sub() currentShape.CheckboxUnchecked(currentStartIndex, currentLength),
                                         AddressOf TextFormatRule.ClearLeadingSpaceBoxes,
                                         False)
                                     Next
@@ -430,8 +430,8 @@ Partial Public Class FormattingTaskPane
                                 ' Old Font Rule Used Globally here.
                                 If Not TextFormatRule.IsTextFontNameCorrect(sh) Then
                                     hasIssues = True
-                                    Dim sampleFont As String = GetSampleText(sh)
-                                    AddCheckbox(allIssuesPanel, $"Font (""{sampleFont}"")", checkboxActions, Sub() Font_FixButtonClick(TextFormatRule, sh), Sub() FontCheckbox_Checked(TextFormatRule, sh), Sub() FontCheckbox_Unchecked(TextFormatRule), False)
+                                    Dim sampleText As String = GetSampleText(sh)
+                                    AddCheckbox(allIssuesPanel, $"Font (""{sampleText}"")", checkboxActions, Sub() Font_FixButtonClick(TextFormatRule, sh), Sub() FontCheckbox_Checked(TextFormatRule, sh), Sub() FontCheckbox_Unchecked(TextFormatRule), False)
                                 End If
 
                                 ' End of textframe for color check here
@@ -568,8 +568,8 @@ Partial Public Class FormattingTaskPane
                                 ' The template is built in code for each color issue. The factory
                                 ' names "CheckBoxBorder" and "CheckPath" must match the trigger
                                 ' setter targets below, or the setters cannot find their elements.
-                                Dim checkBoxTemplate As New FrameworkElementFactory(GetType(StackPanel))
-                                checkBoxTemplate.SetValue(StackPanel.OrientationProperty, Orientation.Horizontal)
+                                Dim checkBoxVisualTree As New FrameworkElementFactory(GetType(StackPanel))
+                                checkBoxVisualTree.SetValue(StackPanel.OrientationProperty, Orientation.Horizontal)
 
                                 Dim borderFactory As New FrameworkElementFactory(GetType(Border))
                                 borderFactory.Name = "CheckBoxBorder"
@@ -601,10 +601,10 @@ Partial Public Class FormattingTaskPane
                                 Dim contentPresenterFactory As New FrameworkElementFactory(GetType(ContentPresenter))
                                 contentPresenterFactory.SetValue(ContentPresenter.VerticalAlignmentProperty, VerticalAlignment.Center)
 
-                                checkBoxTemplate.AppendChild(borderFactory)
-                                checkBoxTemplate.AppendChild(contentPresenterFactory)
+                                checkBoxVisualTree.AppendChild(borderFactory)
+                                checkBoxVisualTree.AppendChild(contentPresenterFactory)
 
-                                Dim checkBoxStyle = New ControlTemplate(GetType(CheckBox)) With {.VisualTree = checkBoxTemplate}
+                                Dim checkBoxTemplate = New ControlTemplate(GetType(CheckBox)) With {.VisualTree = checkBoxVisualTree}
 
                                 Dim isCheckedTrigger = New Trigger With {
                                         .Property = ToggleButton.IsCheckedProperty,
@@ -622,10 +622,10 @@ Partial Public Class FormattingTaskPane
                                 isHoverOverTrigger.Setters.Add(New Setter(Border.BorderBrushProperty, Brushes.Black, "CheckBoxBorder"))
                                 isHoverOverTrigger.Setters.Add(New Setter(Border.BorderThicknessProperty, New Thickness(1.5), "CheckBoxBorder"))
 
-                                checkBoxStyle.Triggers.Add(isCheckedTrigger)
-                                checkBoxStyle.Triggers.Add(isHoverOverTrigger)
+                                checkBoxTemplate.Triggers.Add(isCheckedTrigger)
+                                checkBoxTemplate.Triggers.Add(isHoverOverTrigger)
 
-                                ColorNoneCheckBox.Template = checkBoxStyle
+                                ColorNoneCheckBox.Template = checkBoxTemplate
 
                                 ' The checkbox is added first and its combo box directly under it.
                                 allIssuesPanel.Children.Add(ColorNoneCheckBox)
@@ -673,10 +673,10 @@ Partial Public Class FormattingTaskPane
                     ' ResultPanel.
                     AddHandler fixButton.Click, Sub() FixSlideIssues(allIssuesPanel, allIssuesContainer, fixButton)
 
-                    ' Add the slide number to the header, then the header and the issues to the title panel
+                    ' Add the slide number to the header, then the header and the issues to the slide card
                     headerPanel.Children.Add(slideLabel)
-                    titleFormatStackPanel.Children.Add(headerPanel)
-                    titleFormatStackPanel.Children.Add(allIssuesPanel)
+                    slideCard.Children.Add(headerPanel)
+                    slideCard.Children.Add(allIssuesPanel)
                     allIssuesPanel.Children.Add(fixButton)
 
                     ' Slide Number Change Here and Shape Margins.
@@ -686,16 +686,16 @@ Partial Public Class FormattingTaskPane
                         .CornerRadius = New CornerRadius(5),
                         .Padding = New Thickness(10),
                         .Margin = New Thickness(0, 0, 10, 10),
-                        .Child = titleFormatStackPanel
+                        .Child = slideCard
                     }
 
                     'ResultPanel is our main INFO BOX for everything.  It has scroll viewer config in the xaml
                     ResultPanel.Children.Add(allIssuesContainer)
 
                     ' Add the entire container to the list of containers
-                    AllIssueContainers.Add(titleFormatStackPanel)
+                    AllIssueContainers.Add(slideCard)
 
-                    AddHandler slideLabel.MouseLeftButtonUp, Sub() SlideLabel_MouseLeftButtonUp(titleFormatStackPanel)
+                    AddHandler slideLabel.MouseLeftButtonUp, Sub() SlideLabel_MouseLeftButtonUp(slideCard)
 
                 End If
 
