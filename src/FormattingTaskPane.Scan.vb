@@ -288,8 +288,8 @@ Partial Public Class FormattingTaskPane
                                         AddCheckbox(allIssuesPanel,
                                                      $"Double Spaces in Table ({currentText})",
                                                      checkboxActions,
-                                                     Sub() currentCell.CheckboxChecked(currentCharIndex, currentLength),
-                                                     Sub() currentCell.CheckboxUnchecked(currentCharIndex, currentLength),
+                                                     Sub() currentCell.FixSpaceMatch(currentCharIndex, currentLength),
+                                                     Sub() currentCell.ShowSpaceMatch(currentCharIndex, currentLength),
                                                      AddressOf TextFormatRule.ClearDoubleSpaceBoxesInTable,
                                                      False)
                                     Next
@@ -312,8 +312,8 @@ Partial Public Class FormattingTaskPane
                                         Dim currentLength As Integer = leadingSpaceData.Item5
 
                                         AddCheckbox(allIssuesPanel, $"Leading Spaces in Table ({currentText})", checkboxActions,
-                                                    Sub() currentCell.CheckboxChecked(currentCharIndex, currentLength),
-                                                    Sub() currentCell.CheckboxUnchecked(currentCharIndex, currentLength),
+                                                    Sub() currentCell.FixSpaceMatch(currentCharIndex, currentLength),
+                                                    Sub() currentCell.ShowSpaceMatch(currentCharIndex, currentLength),
                                                     AddressOf TextFormatRule.ClearLeadingSpaceBoxesInTable,
                                                     False)
                                     Next
@@ -337,7 +337,7 @@ Partial Public Class FormattingTaskPane
                                         Dim displayText As String = fontData.Item5
 
                                         AddCheckbox(allIssuesPanel, $"Font mismatch in table: ({displayText})", checkboxActions,
-                                                    Sub() currentCell.CheckboxChecked(bodyFont),
+                                                    Sub() currentCell.FixCellFont(bodyFont),
                                                     Nothing, Nothing, False)
                                     Next
                                 End If
@@ -363,7 +363,7 @@ Partial Public Class FormattingTaskPane
                                         Dim fontName As String = match.Item2
 
                                         AddCheckbox(allIssuesPanel, $"Font mismatch in chart ({element}: {fontName})", checkboxActions,
-                                                    Sub() sh.Chart_Fix_or_Check(bodyFont),
+                                                    Sub() sh.FixChartFonts(bodyFont),
                                                     Nothing, Nothing, False)
                                     Next
                                 End If ' End Mismatch font
@@ -393,7 +393,7 @@ Partial Public Class FormattingTaskPane
 
                                         ' Handle the issue
                                         AddCheckbox(allIssuesPanel, $"Double Spaces ({currentText})", checkboxActions,
-                                        Sub() sh.CheckboxChecked(currentStartIndex),
+                                        Sub() sh.FixSpaceMatch(currentStartIndex),
                                         AddressOf TextFormatRule.ClearDoubleSpaceBoxes,
                                         AddressOf TextFormatRule.ClearDoubleSpaceBoxes,
                                         False)
@@ -420,8 +420,8 @@ Partial Public Class FormattingTaskPane
 
                                         'This checks for manual double spacing to left sides of sentences
                                         AddCheckbox(allIssuesPanel, $"Leading Spaces ({currentText})", checkboxActions,
-                                        Sub() currentShape.CheckboxChecked(currentStartIndex, currentLength),
-                                        Sub() currentShape.CheckboxUnchecked(currentStartIndex, currentLength),
+                                        Sub() currentShape.FixSpaceMatch(currentStartIndex, currentLength),
+                                        Sub() currentShape.ShowSpaceMatch(currentStartIndex, currentLength),
                                         AddressOf TextFormatRule.ClearLeadingSpaceBoxes,
                                         False)
                                     Next

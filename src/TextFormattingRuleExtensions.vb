@@ -2,7 +2,7 @@ Imports System.Runtime.CompilerServices
 Imports Microsoft.Office.Interop.PowerPoint
 
 ''' <summary>
-''' The Global Check rows' fix (CheckboxChecked, Chart_Fix_or_Check) and show (CheckboxUnchecked)
+''' The Global Check rows' fix (FixSpaceMatch, FixCellFont, FixChartFonts) and show (ShowSpaceMatch)
 ''' actions for spacing and fonts, carried out by TextFormattingRule.
 ''' </summary>
 Module TextFormattingRuleExtensions
@@ -21,12 +21,12 @@ Module TextFormattingRuleExtensions
 
     ' Double space in a text box; start is the 0-based match start, Characters counts from 1.
     <Extension()>
-    Public Sub CheckboxChecked(sh As Shape, start As Integer)
+    Public Sub FixSpaceMatch(sh As Shape, start As Integer)
         Rule.FixDoubleSpaceAt(sh, start + 1)
     End Sub
 
     <Extension()>
-    Public Sub CheckboxChecked(sh As Shape, start As Integer, length As Integer)
+    Public Sub FixSpaceMatch(sh As Shape, start As Integer, length As Integer)
         Select Case SpaceMatchKind(sh, start)
             Case "cell double" : Rule.FixDoubleSpaceAt(sh)
             Case "cell leading" : Rule.FixLeadingSpacestable(sh)
@@ -35,7 +35,7 @@ Module TextFormattingRuleExtensions
     End Sub
 
     <Extension()>
-    Public Sub CheckboxUnchecked(sh As Shape, start As Integer, length As Integer)
+    Public Sub ShowSpaceMatch(sh As Shape, start As Integer, length As Integer)
         Select Case SpaceMatchKind(sh, start)
             Case "cell double" : Rule.ShowDoubleSpaceBoxForTableCell(sh, start, length)
             Case "cell leading" : Rule.ShowLeadingSpaceBoxForTableCell(sh, start, length)
@@ -45,12 +45,12 @@ Module TextFormattingRuleExtensions
 
     ' Font of a table cell
     <Extension()>
-    Public Sub CheckboxChecked(sh As Shape, fontName As String)
+    Public Sub FixCellFont(sh As Shape, fontName As String)
         Rule.FixFontInTableCell(sh, fontName)
     End Sub
 
     <Extension()>
-    Public Sub Chart_Fix_or_Check(sh As Shape, fontName As String)
+    Public Sub FixChartFonts(sh As Shape, fontName As String)
         Rule.FixChartFonts(sh, fontName)
     End Sub
 End Module
