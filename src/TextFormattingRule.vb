@@ -465,7 +465,7 @@ Public Class TextFormattingRule
             Dim tf = cellShape.TextFrame2
             Dim alignment = tf.TextRange.ParagraphFormat.Alignment
             Dim anchor = tf.VerticalAnchor
-            Dim cell = tf.TextRange
+            Dim cellText = tf.TextRange
             Dim cellLeft = cellShape.Left
             Dim cellTop = cellShape.Top
 
@@ -474,8 +474,8 @@ Public Class TextFormattingRule
             Dim marginTop = tf.MarginTop
             Dim marginBottom = tf.MarginBottom
 
-            Dim totalWidth = cell.BoundWidth
-            Dim totalHeight = cell.BoundHeight
+            Dim totalWidth = cellText.BoundWidth
+            Dim totalHeight = cellText.BoundHeight
             Dim cellWidth = cellShape.Width
             Dim cellHeight = cellShape.Height
 
@@ -517,8 +517,8 @@ Public Class TextFormattingRule
                 Dim boundHeight = If(tr.BoundHeight >= 1, tr.BoundHeight, 10)
 
                 ' Relative offset within text block
-                Dim relativeLeft = boundLeft - cell.BoundLeft
-                Dim relativeTop = boundTop - cell.BoundTop
+                Dim relativeLeft = boundLeft - cellText.BoundLeft
+                Dim relativeTop = boundTop - cellText.BoundTop
 
                 ' Final absolute position on slide
                 Dim finalLeft = cellLeft + additionalLeftOffset + relativeLeft
@@ -588,7 +588,7 @@ Public Class TextFormattingRule
         Return matchesList
     End Function
 
-    Public Sub FixLeadingSpacestable(cellShape As PowerPoint.Shape)
+    Public Sub FixLeadingSpacesInTable(cellShape As PowerPoint.Shape)
         If cellShape Is Nothing OrElse Not cellShape.HasTextFrame OrElse Not cellShape.TextFrame.HasText Then Exit Sub
 
         Try
@@ -628,7 +628,7 @@ Public Class TextFormattingRule
             Dim tf = cellShape.TextFrame2
             Dim alignment = tf.TextRange.ParagraphFormat.Alignment
             Dim anchor = tf.VerticalAnchor
-            Dim cell = tf.TextRange
+            Dim cellText = tf.TextRange
             Dim cellLeft = cellShape.Left
             Dim cellTop = cellShape.Top
 
@@ -637,8 +637,8 @@ Public Class TextFormattingRule
             Dim marginTop = tf.MarginTop
             Dim marginBottom = tf.MarginBottom
 
-            Dim totalWidth = cell.BoundWidth
-            Dim totalHeight = cell.BoundHeight
+            Dim totalWidth = cellText.BoundWidth
+            Dim totalHeight = cellText.BoundHeight
             Dim cellWidth = cellShape.Width
             Dim cellHeight = cellShape.Height
 
@@ -673,8 +673,8 @@ Public Class TextFormattingRule
                 Dim boundHeight = If(tr.BoundHeight >= 1, tr.BoundHeight, 10)
 
                 ' Relative offset within text block
-                Dim relativeLeft = boundLeft - cell.BoundLeft
-                Dim relativeTop = boundTop - cell.BoundTop
+                Dim relativeLeft = boundLeft - cellText.BoundLeft
+                Dim relativeTop = boundTop - cellText.BoundTop
 
                 ' Final absolute position on slide
                 Dim finalLeft = cellLeft + additionalLeftOffset + relativeLeft
@@ -700,7 +700,7 @@ Public Class TextFormattingRule
     End Sub
 #End Region
 #Region "Fonts - Table Cells"
-    Public Function GetIncorrectFontMatchesInTable(tableShape As PowerPoint.Shape, ByRef bodyFontOut As String) As List(Of (tableShape As PowerPoint.Shape, cellShape As PowerPoint.Shape, row As Integer, col As Integer, displatText As String))
+    Public Function GetIncorrectFontMatchesInTable(tableShape As PowerPoint.Shape, ByRef bodyFontOut As String) As List(Of (tableShape As PowerPoint.Shape, cellShape As PowerPoint.Shape, row As Integer, col As Integer, displayText As String))
         Dim matchesList As New List(Of (PowerPoint.Shape, PowerPoint.Shape, Integer, Integer, String))
         Dim slide As Slide = TryCast(tableShape.Parent, Slide)
         If slide Is Nothing Then Return matchesList

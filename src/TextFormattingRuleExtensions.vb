@@ -29,7 +29,7 @@ Module TextFormattingRuleExtensions
     Public Sub FixSpaceMatch(sh As Shape, start As Integer, length As Integer)
         Select Case SpaceMatchKind(sh, start)
             Case "cell double" : Rule.FixDoubleSpaceAt(sh)
-            Case "cell leading" : Rule.FixLeadingSpacestable(sh)
+            Case "cell leading" : Rule.FixLeadingSpacesInTable(sh)
             Case Else : Rule.FixLeadingSpaces(sh)
         End Select
     End Sub

@@ -115,7 +115,7 @@ Public Class FormattingRuleTests
         Assert.Same(cell1, rule.GetDoubleSpaceMatchesInTable(table).Single().Item2)
         Assert.Same(cell2, rule.GetLeadingSpaceMatchesInTable(table).Single().Item2)
         rule.FixDoubleSpaceAt(cell1)
-        rule.FixLeadingSpacestable(cell2)
+        rule.FixLeadingSpacesInTable(cell2)
         Assert.Empty(rule.GetDoubleSpaceMatchesInTable(table))
         Assert.Empty(rule.GetLeadingSpaceMatchesInTable(table))
     End Sub
