@@ -63,16 +63,16 @@ Partial Public Class FormattingTaskPane
             Next
 
             ' Remove the empty border
-            For Each actBorder In ResultPanel.Children.OfType(Of Border)().ToList()
-                Dim actPanel = TryCast(actBorder.Child, StackPanel)
-                If actPanel Is Nothing Then Continue For
+            For Each groupBorder In ResultPanel.Children.OfType(Of Border)().ToList()
+                Dim groupPanel = TryCast(groupBorder.Child, StackPanel)
+                If groupPanel Is Nothing Then Continue For
 
                 ' This checks every border in the results, not only those touched here. A border
                 ' counts as empty only when no checkbox is left anywhere in it.
-                Dim emptyBorder = Not FindVisualChildren(Of CheckBox)(actPanel).Any()
+                Dim emptyBorder = Not FindVisualChildren(Of CheckBox)(groupPanel).Any()
                 If emptyBorder Then
-                    ResultPanel.Children.Remove(actBorder)
-                    AllGroupBordersByGeneral.Remove(actBorder)
+                    ResultPanel.Children.Remove(groupBorder)
+                    AllGroupBordersByGeneral.Remove(groupBorder)
                 End If
             Next
 

@@ -287,11 +287,10 @@ Partial Public Class FormattingTaskPane
                 .HorizontalAlignment = HorizontalAlignment.Left,
                 .Margin = New Thickness(0, 0, 10, 0)
             }
-                    Dim slideShapeTextBlock As TextBlock = slideTextBlock
                     Dim shapeBorder As New Border()
                     shapeBorder.CornerRadius = New CornerRadius(4)
                     shapeBorder.Background = New SolidColorBrush(Color.FromRgb(243, 243, 243))
-                    shapeBorder.Child = slideShapeTextBlock
+                    shapeBorder.Child = slideTextBlock
                     shapeBorder.Margin = New Thickness(3)
                     shapeBorder.Height = 25
                     shapeBorder.Width = 200

@@ -249,7 +249,7 @@ Partial Public Class FormattingTaskPane
                         If btn IsNot Nothing Then panel.Children.Remove(btn)
 
                         ' Find and collect the matching Border
-                        Dim issueContainer = AllIssueContainers.FirstOrDefault(Function(spj) ReferenceEquals(panel.Parent, spj))
+                        Dim issueContainer = AllIssueContainers.FirstOrDefault(Function(card) ReferenceEquals(panel.Parent, card))
                         If issueContainer IsNot Nothing Then
                             Dim parentBorder = TryCast(issueContainer.Parent, Border)
                             If parentBorder IsNot Nothing Then containersToRemove.Add(parentBorder)
@@ -260,8 +260,8 @@ Partial Public Class FormattingTaskPane
             Next
 
             ' 3. FINALLY: Remove borders from ResultPanel
-            For Each act In containersToRemove
-                ResultPanel.Children.Remove(act)
+            For Each container In containersToRemove
+                ResultPanel.Children.Remove(container)
             Next
 
             ' 4. If no fix article panels are left, show the brand pass panel
@@ -343,15 +343,13 @@ Partial Public Class FormattingTaskPane
         stack.Children.Add(header)
         stack.Children.Add(content)
 
-        Dim fixBorder = New Border() With {
+        Return New Border() With {
         .Background = Brushes.White,
         .CornerRadius = New CornerRadius(5), ' smooth & rounded corners
         .Padding = New Thickness(12), ' space around content inside the box
         .Margin = New Thickness(0, 8, 0, 8),
         .Child = stack
     }
-
-        Return fixBorder
     End Function
 
 End Class
