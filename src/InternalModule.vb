@@ -86,12 +86,12 @@ Module InternalModule
         Dim defaultMargin As Single = 5
         Dim leftPos As Single = 10
         Dim topPos As Single = 10
-        Dim simpleWidth As Single = 200
-        Dim simpleHeight As Single = 100
+        Dim stickerWidth As Single = 200
+        Dim stickerHeight As Single = 100
 
         For Each slide As Microsoft.Office.Interop.PowerPoint.Slide In slideRange
-            Dim shape1 = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, leftPos, topPos, simpleWidth, simpleHeight)
-            With shape1.TextFrame
+            Dim sticker = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, leftPos, topPos, stickerWidth, stickerHeight)
+            With sticker.TextFrame
                 ' With no auto-size and word wrap on, long text wraps inside the fixed 200 by 100
                 ' box instead of growing it.
                 .AutoSize = Microsoft.Office.Interop.PowerPoint.PpAutoSize.ppAutoSizeNone
@@ -110,11 +110,11 @@ Module InternalModule
                 .TextRange.ParagraphFormat.Bullet.Type = Microsoft.Office.Interop.PowerPoint.PpBulletType.ppBulletNone
             End With
 
-            With shape1.TextFrame2
-                .MarginLeft = 5
-                .MarginTop = 5
-                .MarginRight = 5
-                .MarginBottom = 5
+            With sticker.TextFrame2
+                .MarginLeft = defaultMargin
+                .MarginTop = defaultMargin
+                .MarginRight = defaultMargin
+                .MarginBottom = defaultMargin
                 .AutoSize = Microsoft.Office.Core.MsoAutoSize.msoAutoSizeNone
                 .VerticalAnchor = Microsoft.Office.Core.MsoVerticalAnchor.msoAnchorTop
 
@@ -128,15 +128,15 @@ Module InternalModule
                 End With
             End With
 
-            shape1.TextFrame2.AutoSize = Microsoft.Office.Core.MsoAutoSize.msoAutoSizeNone
+            sticker.TextFrame2.AutoSize = Microsoft.Office.Core.MsoAutoSize.msoAutoSizeNone
 
-            With shape1
+            With sticker
                 .Fill.ForeColor.RGB = RGB(255, 255, 0)
                 .Line.Visible = Microsoft.Office.Core.MsoTriState.msoFalse
             End With
             ' Releases the interop wrapper on each pass so the shape reference does not wait for
-            ' garbage collection. shape1 is not touched after this.
-            If Runtime.InteropServices.Marshal.IsComObject(shape1) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape1)
+            ' garbage collection. sticker is not touched after this.
+            If Runtime.InteropServices.Marshal.IsComObject(sticker) Then Runtime.InteropServices.Marshal.ReleaseComObject(sticker)
         Next
     End Sub
 
@@ -164,10 +164,10 @@ Module InternalModule
             ' The shape is created at 0,0 and moved later. Its final left of -100 with width 90
             ' puts the right edge at -10, fully left of the slide, which is what lets the delete
             ' routines find it.
-            Dim shape7 = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, 0, 0, 90.0F, 30)
-            Dim tf7 As Microsoft.Office.Interop.PowerPoint.TextFrame
-            tf7 = shape7.TextFrame
-            With tf7
+            Dim sticker = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, 0, 0, 90.0F, 30)
+            Dim stickerFrame As Microsoft.Office.Interop.PowerPoint.TextFrame
+            stickerFrame = sticker.TextFrame
+            With stickerFrame
                 .AutoSize = Microsoft.Office.Interop.PowerPoint.PpAutoSize.ppAutoSizeNone
                 ' Word wrap off keeps "Done" on one line in the 90-point box with zero margins.
                 .WordWrap = Microsoft.Office.Core.MsoTriState.msoFalse
@@ -186,17 +186,17 @@ Module InternalModule
                 .AutoSize = Microsoft.Office.Interop.PowerPoint.PpAutoSize.ppAutoSizeNone
             End With
 
-            With shape7
+            With sticker
                 .Fill.ForeColor.RGB = RGB(255, 255, 0)
                 .Line.Visible = Microsoft.Office.Core.MsoTriState.msoFalse
             End With
 
-            shape7.Left = leftPos
-            shape7.Top = topPos
+            sticker.Left = leftPos
+            sticker.Top = topPos
             ' The text frame wrapper is released after the shape it came from. Neither is used
             ' again in this pass.
-            If Runtime.InteropServices.Marshal.IsComObject(shape7) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape7)
-            If Runtime.InteropServices.Marshal.IsComObject(tf7) Then Runtime.InteropServices.Marshal.ReleaseComObject(tf7)
+            If Runtime.InteropServices.Marshal.IsComObject(sticker) Then Runtime.InteropServices.Marshal.ReleaseComObject(sticker)
+            If Runtime.InteropServices.Marshal.IsComObject(stickerFrame) Then Runtime.InteropServices.Marshal.ReleaseComObject(stickerFrame)
         Next
     End Sub
 
@@ -223,10 +223,10 @@ Module InternalModule
         Dim versionNumber As Integer = 1
 
         For Each slide As Microsoft.Office.Interop.PowerPoint.Slide In slideRange
-            Dim shape7 = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, 0, 0, 90.0F, 30)
-            Dim tf7 As Microsoft.Office.Interop.PowerPoint.TextFrame
-            tf7 = shape7.TextFrame
-            With tf7
+            Dim sticker = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, 0, 0, 90.0F, 30)
+            Dim stickerFrame As Microsoft.Office.Interop.PowerPoint.TextFrame
+            stickerFrame = sticker.TextFrame
+            With stickerFrame
                 .AutoSize = Microsoft.Office.Interop.PowerPoint.PpAutoSize.ppAutoSizeNone
                 .WordWrap = Microsoft.Office.Core.MsoTriState.msoFalse
                 .TextRange.Text = "v" & versionNumber
@@ -243,17 +243,17 @@ Module InternalModule
                 .TextRange.ParagraphFormat.Bullet.Type = Microsoft.Office.Interop.PowerPoint.PpBulletType.ppBulletNone
             End With
 
-            With shape7
+            With sticker
                 .Fill.ForeColor.RGB = RGB(255, 255, 0)
                 .Line.Visible = Microsoft.Office.Core.MsoTriState.msoFalse
             End With
 
             ' This is the same off-slide spot as the Done sticker, so a Done and a version sticker
             ' on one slide overlap.
-            shape7.Left = leftPos
-            shape7.Top = topPos
-            If Runtime.InteropServices.Marshal.IsComObject(shape7) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape7)
-            If Runtime.InteropServices.Marshal.IsComObject(tf7) Then Runtime.InteropServices.Marshal.ReleaseComObject(tf7)
+            sticker.Left = leftPos
+            sticker.Top = topPos
+            If Runtime.InteropServices.Marshal.IsComObject(sticker) Then Runtime.InteropServices.Marshal.ReleaseComObject(sticker)
+            If Runtime.InteropServices.Marshal.IsComObject(stickerFrame) Then Runtime.InteropServices.Marshal.ReleaseComObject(stickerFrame)
 
             versionNumber += 1
         Next
@@ -287,10 +287,10 @@ Module InternalModule
             Dim slideNumber As Integer = slideNumberInput
 
             For Each slide As Microsoft.Office.Interop.PowerPoint.Slide In slideRange
-                Dim shape8 = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, 0, 0, 90.0F, 30)
-                Dim tf8 As Microsoft.Office.Interop.PowerPoint.TextFrame
-                tf8 = shape8.TextFrame
-                With tf8
+                Dim sticker = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, 0, 0, 90.0F, 30)
+                Dim stickerFrame As Microsoft.Office.Interop.PowerPoint.TextFrame
+                stickerFrame = sticker.TextFrame
+                With stickerFrame
                     .AutoSize = Microsoft.Office.Interop.PowerPoint.PpAutoSize.ppAutoSizeNone
                     .WordWrap = Microsoft.Office.Core.MsoTriState.msoFalse
                     .TextRange.Text = "Slide " & slideNumber
@@ -307,15 +307,15 @@ Module InternalModule
                     .TextRange.ParagraphFormat.Bullet.Type = Microsoft.Office.Interop.PowerPoint.PpBulletType.ppBulletNone
                 End With
 
-                With shape8
+                With sticker
                     .Fill.ForeColor.RGB = RGB(255, 255, 0)
                     .Line.Visible = Microsoft.Office.Core.MsoTriState.msoFalse
                 End With
 
-                shape8.Left = leftPos
-                shape8.Top = topPos
-                If Runtime.InteropServices.Marshal.IsComObject(shape8) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape8)
-                If Runtime.InteropServices.Marshal.IsComObject(tf8) Then Runtime.InteropServices.Marshal.ReleaseComObject(tf8)
+                sticker.Left = leftPos
+                sticker.Top = topPos
+                If Runtime.InteropServices.Marshal.IsComObject(sticker) Then Runtime.InteropServices.Marshal.ReleaseComObject(sticker)
+                If Runtime.InteropServices.Marshal.IsComObject(stickerFrame) Then Runtime.InteropServices.Marshal.ReleaseComObject(stickerFrame)
                 ' VB checks integer overflow, so an entry of 2147483647 throws OverflowException
                 ' here after the first label has been added.
                 slideNumber += 1
@@ -353,10 +353,10 @@ Module InternalModule
             Dim slideNumber As Integer = slideNumberInput
 
             For Each slide As Microsoft.Office.Interop.PowerPoint.Slide In slideRange
-                Dim shape8 = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, 0, 0, 90.0F, 30)
-                Dim tf8 As Microsoft.Office.Interop.PowerPoint.TextFrame
-                tf8 = shape8.TextFrame
-                With tf8
+                Dim sticker = slide.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle, 0, 0, 90.0F, 30)
+                Dim stickerFrame As Microsoft.Office.Interop.PowerPoint.TextFrame
+                stickerFrame = sticker.TextFrame
+                With stickerFrame
                     .AutoSize = Microsoft.Office.Interop.PowerPoint.PpAutoSize.ppAutoSizeNone
                     .WordWrap = Microsoft.Office.Core.MsoTriState.msoFalse
                     .TextRange.Text = "Slide " & slideNumber
@@ -373,15 +373,15 @@ Module InternalModule
                     .TextRange.ParagraphFormat.Bullet.Type = Microsoft.Office.Interop.PowerPoint.PpBulletType.ppBulletNone
                 End With
 
-                With shape8
+                With sticker
                     .Fill.ForeColor.RGB = RGB(255, 255, 0)
                     .Line.Visible = Microsoft.Office.Core.MsoTriState.msoFalse
                 End With
 
-                shape8.Left = leftPos
-                shape8.Top = topPos
-                If Runtime.InteropServices.Marshal.IsComObject(shape8) Then Runtime.InteropServices.Marshal.ReleaseComObject(shape8)
-                If Runtime.InteropServices.Marshal.IsComObject(tf8) Then Runtime.InteropServices.Marshal.ReleaseComObject(tf8)
+                sticker.Left = leftPos
+                sticker.Top = topPos
+                If Runtime.InteropServices.Marshal.IsComObject(sticker) Then Runtime.InteropServices.Marshal.ReleaseComObject(sticker)
+                If Runtime.InteropServices.Marshal.IsComObject(stickerFrame) Then Runtime.InteropServices.Marshal.ReleaseComObject(stickerFrame)
             Next
         Else
 
@@ -421,12 +421,12 @@ Module InternalModule
         ' Loop through the selected slides
         For Each slide As Microsoft.Office.Interop.PowerPoint.Slide In slideRange
             ' Loop through shapes in reverse order to handle deletion
-            For Each_shape = slide.Shapes.Count To 1 Step -1
+            For shapeIndex = slide.Shapes.Count To 1 Step -1
                 ' A shape is removed only when its fill is one of the listed sticker colours and
                 ' it reaches past at least one slide edge. Name and text are not checked, so any
                 ' shape of the user's own that meets both tests is removed too, while a sticker
                 ' dragged fully onto the slide stays.
-                With slide.Shapes(Each_shape)
+                With slide.Shapes(shapeIndex)
                     ' Implement check for sticker shapes
                     If (.Fill.ForeColor.RGB = yellow OrElse .Fill.ForeColor.RGB = blue OrElse .Fill.ForeColor.RGB = grey OrElse .Fill.ForeColor.RGB = coral OrElse .Fill.ForeColor.RGB = ptgreen OrElse .Fill.ForeColor.RGB = ptorange OrElse .Fill.ForeColor.RGB = ptred OrElse .Fill.ForeColor.RGB = white) _
                             AndAlso (.Left < 0 Or .Left + .Width > SlideWidth Or .Top < 0 Or .Top + .Height > SlideHeight) Then
@@ -459,8 +459,8 @@ Module InternalModule
         For Each sld As Microsoft.Office.Interop.PowerPoint.Slide In app.ActivePresentation.Slides
             ' Counting down keeps the lower indexes valid after each Delete. Counting up would
             ' skip the shape that moves into the deleted position.
-            For Each_shp = sld.Shapes.Count To 1 Step -1
-                With sld.Shapes(Each_shp)
+            For shapeIndex = sld.Shapes.Count To 1 Step -1
+                With sld.Shapes(shapeIndex)
                     ' Delete all stickers
                     If (.Fill.ForeColor.RGB = yellow OrElse .Fill.ForeColor.RGB = blue OrElse .Fill.ForeColor.RGB = grey OrElse .Fill.ForeColor.RGB = coral OrElse .Fill.ForeColor.RGB = ptgreen OrElse .Fill.ForeColor.RGB = ptorange OrElse .Fill.ForeColor.RGB = ptred OrElse .Fill.ForeColor.RGB = white) _
                            AndAlso (.Left < 0 Or .Left + .Width > SlideWidth Or .Top < 0 Or .Top + .Height > SlideHeight) Then
