@@ -61,8 +61,7 @@ Module Asset_Group
             Dim dpiX As Single = g.DpiX
             ' Scaling relative to the 96 DPI baseline, e.g. 144 DPI gives 150. Only the
             ' horizontal desktop DPI is read.
-            Dim scalingPercentage As Integer = CInt((dpiX / 96) * 100) ' Convert the DPI to percentage
-            Return scalingPercentage
+            Return CInt((dpiX / 96) * 100) ' Convert the DPI to percentage
         End Using
     End Function
 
@@ -70,16 +69,14 @@ Module Asset_Group
         Dim scalingPercentage As Integer = GetScreenScalingPercentage()
         Dim baseWidth As Integer = 330 ' Base width at 100% scaling
         ' E.g. at 150 percent this is 330 * 1.5 = 495.
-        Dim scaledWidth As Integer = CInt(baseWidth * (scalingPercentage / 100.0F)) ' Adjust width based on scaling
-        Return scaledWidth
+        Return CInt(baseWidth * (scalingPercentage / 100.0F)) ' Adjust width based on scaling
     End Function
 
     Private Function GetScaledWidthLayoutTools() As Integer
         Dim scalingPercentage As Integer = GetScreenScalingPercentage()
         Dim baseWidth As Integer = 280 ' Base width at 100% scaling
         ' E.g. at 125 percent this is 280 * 1.25 = 350.
-        Dim scaledWidth As Integer = CInt(baseWidth * (scalingPercentage / 100.0F)) ' Adjust width based on scaling
-        Return scaledWidth
+        Return CInt(baseWidth * (scalingPercentage / 100.0F)) ' Adjust width based on scaling
     End Function
 
 
@@ -104,28 +101,28 @@ Module Asset_Group
             'Create a NewObject CustomTaskPane for the active presentation
             Layout_Tools_Host = New Layout_Host()
             ' The title is a single space, so the pane header shows no visible text.
-            Dim sc As Microsoft.Office.Tools.CustomTaskPane = Globals.ThisAddIn.CustomTaskPanes.Add(Layout_Tools_Host, " ")
+            Dim layoutPane As Microsoft.Office.Tools.CustomTaskPane = Globals.ThisAddIn.CustomTaskPanes.Add(Layout_Tools_Host, " ")
 
             'Store the CustomTaskPane in the dictionary
-            TaskPane_LayoutTools.Add(activePresentation, sc)
+            TaskPane_LayoutTools.Add(activePresentation, layoutPane)
 
             'Set Task Pane Width
-            sc.Width = GetScaledWidthLayoutTools() ' Adjust width based on scaling
+            layoutPane.Width = GetScaledWidthLayoutTools() ' Adjust width based on scaling
             ' The user cannot move the pane to another dock position.
-            sc.DockPositionRestrict = MsoCTPDockPositionRestrict.msoCTPDockPositionRestrictNoChange
+            layoutPane.DockPositionRestrict = MsoCTPDockPositionRestrict.msoCTPDockPositionRestrictNoChange
 
-            AddHandler sc.VisibleChanged, Sub(customSender As System.Object, customEventArgs As System.EventArgs)
-                                              If sc.Visible Then
+            AddHandler layoutPane.VisibleChanged, Sub(customSender As System.Object, customEventArgs As System.EventArgs)
+                                              If layoutPane.Visible Then
                                               End If
                                           End Sub
             ' Make the TaskPane visible
-            sc.Visible = True
+            layoutPane.Visible = True
 
         End If
 
     End Sub
 
-    Public Sub OpenColor_Pallete()
+    Public Sub OpenColor_Palette()
 
         ' Open the Color palette.
         Dim activePresentation As Presentation = Globals.ThisAddIn.Application.ActivePresentation
@@ -140,16 +137,16 @@ Module Asset_Group
             C_Palette = New Color_PaletteHost()
             ' Unlike the layout tools pane, this width is a fixed 165 and is not scaled for
             ' DPI.
-            Dim palletePane As Microsoft.Office.Tools.CustomTaskPane = Globals.ThisAddIn.CustomTaskPanes.Add(C_Palette, " ")
+            Dim palettePane As Microsoft.Office.Tools.CustomTaskPane = Globals.ThisAddIn.CustomTaskPanes.Add(C_Palette, " ")
 
             'Store the CustomTaskPane in the dictionary
-            ColorPaletteTaskPane.Add(activePresentation, palletePane)
+            ColorPaletteTaskPane.Add(activePresentation, palettePane)
 
             ' Set Task Pane Width
-            palletePane.Width = 165
+            palettePane.Width = 165
 
             ' Make the TaskPane visible
-            palletePane.Visible = True
+            palettePane.Visible = True
 
 
         End If

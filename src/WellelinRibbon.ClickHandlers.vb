@@ -132,16 +132,14 @@ Partial Public Class WellelinRibbon
         Dim BaseWidth As Integer = 330
         ' Scales the 330 base width by the DPI percentage. At 150% this gives 495. At 125% the
         ' product is 412.5, and CInt rounds it to 412.
-        Dim ScaledWidth = CInt(BaseWidth * (ScaledPercentage / 100.0F))
-        Return ScaledWidth
+        Return CInt(BaseWidth * (ScaledPercentage / 100.0F))
     End Function
     'Layouttools Get Dimension size
     Private Function GetScaledWidthLayoutTools() As Integer
         Dim ScaledPercentage As Integer = GetScreenScalingPercentage()
         Dim BaseWidth As Integer = 280
         ' Same scaling with a 280 base width. For example, 125% gives 350 and 150% gives 420.
-        Dim ScaledWidth = CInt(BaseWidth * (ScaledPercentage / 100.0F))
-        Return ScaledWidth
+        Return CInt(BaseWidth * (ScaledPercentage / 100.0F))
     End Function
 
     ''' <summary>
@@ -308,7 +306,7 @@ Partial Public Class WellelinRibbon
 
     'ColorPalette
     Private Sub BtnColorPalette_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnColorPalette.Click, BtnCustomColorPalette.Click
-        Asset_Group.OpenColor_Pallete()
+        Asset_Group.OpenColor_Palette()
     End Sub
     'Arrange_Circular
     Private Sub BtnArrangeCircle_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnArrangeCircle.Click, BtnCustomArrangeCircle.Click
