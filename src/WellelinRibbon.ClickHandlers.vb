@@ -189,18 +189,18 @@ Partial Public Class WellelinRibbon
 
         ' Overwritten on each new pane, so this field only refers to the most recent chatbot host.
         Chatbot = New chatbothost
-        Dim ctp_ As Microsoft.Office.Tools.CustomTaskPane = Globals.ThisAddIn.CustomTaskPanes.Add(Chatbot, " ")
-        chatbottaskpane(currentPresentation) = ctp_
+        Dim chatbotPane As Microsoft.Office.Tools.CustomTaskPane = Globals.ThisAddIn.CustomTaskPanes.Add(Chatbot, " ")
+        chatbottaskpane(currentPresentation) = chatbotPane
         ' A fixed width that is not scaled by DPI, unlike the Global Check pane.
-        ctp_.Width = 350
-        ctp_.Visible = True
+        chatbotPane.Width = 350
+        chatbotPane.Visible = True
         ' The handler is attached after Visible is set to True, so it does not see the first show,
         ' only later changes.
-        AddHandler ctp_.VisibleChanged, AddressOf w_VisibleChanged
+        AddHandler chatbotPane.VisibleChanged, AddressOf ChatbotTaskPane_VisibleChanged
 
     End Sub
 
-    Private Sub w_VisibleChanged(sender As Object, e As EventArgs)
+    Private Sub ChatbotTaskPane_VisibleChanged(sender As Object, e As EventArgs)
     End Sub
 
     'Activate_form
@@ -325,11 +325,11 @@ Partial Public Class WellelinRibbon
 
     'Multiply_Shapes
     Private Sub BtnMultiplyShapes_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnMultiplyShapes.Click, BtnCustomMultiplyShapes.Click
-        If MDS Is Nothing OrElse Not MDS.IsVisible Then
-            MDS = New Multiply()
-            MDS.Show()
+        If MultiplyWindow Is Nothing OrElse Not MultiplyWindow.IsVisible Then
+            MultiplyWindow = New Multiply()
+            MultiplyWindow.Show()
         Else
-            MDS.Activate()
+            MultiplyWindow.Activate()
         End If
     End Sub
 
@@ -684,8 +684,8 @@ Partial Public Class WellelinRibbon
             If KeyDown(s.Key) AndAlso s.Ctrl = KeyDown("ControlKey") AndAlso s.Shift = KeyDown("ShiftKey") AndAlso s.Alt = KeyDown("Menu") Then command = s.Command
         Next
         ' A command runs once while its keys are held.
-        If command <> shortCutKey Then
-            shortCutKey = command
+        If command <> lastShortcutCommand Then
+            lastShortcutCommand = command
             If command IsNot Nothing Then ShortcutCommands(command)()
         End If
     End Sub

@@ -90,7 +90,7 @@ Partial Public Class WellelinRibbon
     Private _colorPalette As Color_Palette
 
     Private _layoutTools As Layout_Tools
-    Private shortCutKey As String
+    Private lastShortcutCommand As String
 
     Private WithEvents ShortCutTimer As New System.Windows.Forms.Timer
     Private CheckUpdates As Check_Updates = Nothing
@@ -106,7 +106,7 @@ Partial Public Class WellelinRibbon
     Private UIinfo As UserInfoUI = Nothing
     Private Cleanup As CleanupTool = Nothing
     Private SimilarShape As SelectShape = Nothing
-    Private MDS As Multiply = Nothing
+    Private MultiplyWindow As Multiply = Nothing
     Private Margin As SetMargin = Nothing
     Private Guestimate As ChartGuestimator = Nothing
     Private Table As Table_Align = Nothing
