@@ -40,12 +40,12 @@ Public Class OverAllSlides
             Dim slideNumber As Integer = PPSlide.SlideNumber
             For Each PPShape As Shape In PPSlide.Shapes
                 If PPShape.HasTextFrame AndAlso PPShape.TextFrame.HasText Then
-                    Dim slideText As String = PPShape.TextFrame.TextRange.Text
+                    Dim shapeText As String = PPShape.TextFrame.TextRange.Text
 
                     ' Matches the whole shape text exactly and case-sensitively, so "simple" or a
                     ' label with extra spaces is not counted. A slide with two label shapes is
                     ' counted twice.
-                    Select Case slideText
+                    Select Case shapeText
                         Case "Simple"
                             totalSimple += 1
                             simpleSlideNumbers.Add(slideNumber)
