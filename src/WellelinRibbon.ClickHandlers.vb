@@ -132,16 +132,14 @@ Partial Public Class WellelinRibbon
         Dim BaseWidth As Integer = 330
         ' Scales the 330 base width by the DPI percentage. At 150% this gives 495. At 125% the
         ' product is 412.5, and CInt rounds it to 412.
-        Dim ScaledWidth = CInt(BaseWidth * (ScaledPercentage / 100.0F))
-        Return ScaledWidth
+        Return CInt(BaseWidth * (ScaledPercentage / 100.0F))
     End Function
     'Layouttools Get Dimension size
     Private Function GetScaledWidthLayoutTools() As Integer
         Dim ScaledPercentage As Integer = GetScreenScalingPercentage()
         Dim BaseWidth As Integer = 280
         ' Same scaling with a 280 base width. For example, 125% gives 350 and 150% gives 420.
-        Dim ScaledWidth = CInt(BaseWidth * (ScaledPercentage / 100.0F))
-        Return ScaledWidth
+        Return CInt(BaseWidth * (ScaledPercentage / 100.0F))
     End Function
 
     ''' <summary>
@@ -191,18 +189,18 @@ Partial Public Class WellelinRibbon
 
         ' Overwritten on each new pane, so this field only refers to the most recent chatbot host.
         Chatbot = New chatbothost
-        Dim ctp_ As Microsoft.Office.Tools.CustomTaskPane = Globals.ThisAddIn.CustomTaskPanes.Add(Chatbot, " ")
-        chatbottaskpane(currentPresentation) = ctp_
+        Dim chatbotPane As Microsoft.Office.Tools.CustomTaskPane = Globals.ThisAddIn.CustomTaskPanes.Add(Chatbot, " ")
+        chatbottaskpane(currentPresentation) = chatbotPane
         ' A fixed width that is not scaled by DPI, unlike the Global Check pane.
-        ctp_.Width = 350
-        ctp_.Visible = True
+        chatbotPane.Width = 350
+        chatbotPane.Visible = True
         ' The handler is attached after Visible is set to True, so it does not see the first show,
         ' only later changes.
-        AddHandler ctp_.VisibleChanged, AddressOf w_VisibleChanged
+        AddHandler chatbotPane.VisibleChanged, AddressOf ChatbotTaskPane_VisibleChanged
 
     End Sub
 
-    Private Sub w_VisibleChanged(sender As Object, e As EventArgs)
+    Private Sub ChatbotTaskPane_VisibleChanged(sender As Object, e As EventArgs)
     End Sub
 
     'Activate_form
@@ -308,7 +306,7 @@ Partial Public Class WellelinRibbon
 
     'ColorPalette
     Private Sub BtnColorPalette_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnColorPalette.Click, BtnCustomColorPalette.Click
-        Asset_Group.OpenColor_Pallete()
+        Asset_Group.OpenColor_Palette()
     End Sub
     'Arrange_Circular
     Private Sub BtnArrangeCircle_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnArrangeCircle.Click, BtnCustomArrangeCircle.Click
@@ -327,11 +325,11 @@ Partial Public Class WellelinRibbon
 
     'Multiply_Shapes
     Private Sub BtnMultiplyShapes_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles BtnMultiplyShapes.Click, BtnCustomMultiplyShapes.Click
-        If MDS Is Nothing OrElse Not MDS.IsVisible Then
-            MDS = New Multiply()
-            MDS.Show()
+        If MultiplyWindow Is Nothing OrElse Not MultiplyWindow.IsVisible Then
+            MultiplyWindow = New Multiply()
+            MultiplyWindow.Show()
         Else
-            MDS.Activate()
+            MultiplyWindow.Activate()
         End If
     End Sub
 
@@ -686,8 +684,8 @@ Partial Public Class WellelinRibbon
             If KeyDown(s.Key) AndAlso s.Ctrl = KeyDown("ControlKey") AndAlso s.Shift = KeyDown("ShiftKey") AndAlso s.Alt = KeyDown("Menu") Then command = s.Command
         Next
         ' A command runs once while its keys are held.
-        If command <> shortCutKey Then
-            shortCutKey = command
+        If command <> lastShortcutCommand Then
+            lastShortcutCommand = command
             If command IsNot Nothing Then ShortcutCommands(command)()
         End If
     End Sub
