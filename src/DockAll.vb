@@ -15,14 +15,14 @@ Module DockAll
         If oPPT.ActiveWindow.Selection.Type = Microsoft.Office.Interop.PowerPoint.PpSelectionType.ppSelectionShapes Then
             selSH = oPPT.ActiveWindow.Selection.ShapeRange
             If selSH.Count > 1 Then
-                Dim selFirstSH = (From shape As PowerPoint.Shape In selSH Order By shape.Left).ToList()
+                Dim sortedShapes = (From shape As PowerPoint.Shape In selSH Order By shape.Left).ToList()
 
-                For i = 1 To selFirstSH.Count - 1
-                    selFirstSH(i).LockAspectRatio = MsoTriState.msoFalse
+                For i = 1 To sortedShapes.Count - 1
+                    sortedShapes(i).LockAspectRatio = MsoTriState.msoFalse
                     ' Each shape reads the already-moved shape before it, so the chain closes up
                     ' from the leftmost shape, which stays put. For example, lefts 10 (width 50),
                     ' 100 (width 20) and 200 become 10, 60 and 80.
-                    selFirstSH(i).Left = selFirstSH(i - 1).Left + selFirstSH(i - 1).Width
+                    sortedShapes(i).Left = sortedShapes(i - 1).Left + sortedShapes(i - 1).Width
                 Next i
             End If
         End If
@@ -37,14 +37,14 @@ Module DockAll
         If oPPT.ActiveWindow.Selection.Type = Microsoft.Office.Interop.PowerPoint.PpSelectionType.ppSelectionShapes Then
             selSH = oPPT.ActiveWindow.Selection.ShapeRange
             If selSH.Count > 1 Then
-                Dim selFirstSH = (From shape As PowerPoint.Shape In selSH Order By shape.Left Descending).ToList()
+                Dim sortedShapes = (From shape As PowerPoint.Shape In selSH Order By shape.Left Descending).ToList()
 
-                For i = 1 To selFirstSH.Count - 1
-                    selFirstSH(i).LockAspectRatio = MsoTriState.msoFalse
+                For i = 1 To sortedShapes.Count - 1
+                    sortedShapes(i).LockAspectRatio = MsoTriState.msoFalse
                     ' The shape with the greatest Left stays, and each next one's right edge meets
                     ' the previous one's left. For example, a previous Left of 300 and an own
                     ' Width of 40 give Left 260.
-                    selFirstSH(i).Left = selFirstSH(i - 1).Left - selFirstSH(i).Width
+                    sortedShapes(i).Left = sortedShapes(i - 1).Left - sortedShapes(i).Width
                 Next i
             End If
         End If
@@ -59,11 +59,11 @@ Module DockAll
         If oPPT.ActiveWindow.Selection.Type = Microsoft.Office.Interop.PowerPoint.PpSelectionType.ppSelectionShapes Then
             selSH = oPPT.ActiveWindow.Selection.ShapeRange
             If selSH.Count > 1 Then
-                Dim selFirstSH = (From shape As PowerPoint.Shape In selSH Order By shape.Top).ToList()
+                Dim sortedShapes = (From shape As PowerPoint.Shape In selSH Order By shape.Top).ToList()
 
-                For i = 1 To selFirstSH.Count - 1
-                    selFirstSH(i).LockAspectRatio = MsoTriState.msoFalse
-                    selFirstSH(i).Top = selFirstSH(i - 1).Top + selFirstSH(i - 1).Height
+                For i = 1 To sortedShapes.Count - 1
+                    sortedShapes(i).LockAspectRatio = MsoTriState.msoFalse
+                    sortedShapes(i).Top = sortedShapes(i - 1).Top + sortedShapes(i - 1).Height
                 Next i
 
             End If
@@ -78,15 +78,15 @@ Module DockAll
         If oPPT.ActiveWindow.Selection.Type = Microsoft.Office.Interop.PowerPoint.PpSelectionType.ppSelectionShapes Then
             selSH = oPPT.ActiveWindow.Selection.ShapeRange
             If selSH.Count > 1 Then
-                Dim selFirstSH = (From shape As PowerPoint.Shape In selSH Order By shape.Top + shape.Height).ToList()
+                Dim sortedShapes = (From shape As PowerPoint.Shape In selSH Order By shape.Top + shape.Height).ToList()
 
                 ' Runs from the bottom up so the shape below has already been moved when its Top
                 ' is read. The shape with the lowest bottom edge never moves.
-                For i = selFirstSH.Count - 2 To 0 Step -1
-                    selFirstSH(i).LockAspectRatio = MsoTriState.msoFalse
+                For i = sortedShapes.Count - 2 To 0 Step -1
+                    sortedShapes(i).LockAspectRatio = MsoTriState.msoFalse
                     ' For example, a Top of 300 below and an own Height of 40 give Top 260, so
                     ' this bottom meets the top of the shape below.
-                    selFirstSH(i).Top = selFirstSH(i + 1).Top - selFirstSH(i).Height
+                    sortedShapes(i).Top = sortedShapes(i + 1).Top - sortedShapes(i).Height
                 Next i
 
             End If
@@ -154,19 +154,18 @@ Module DockAll
 
                 '  1) Find out how wide the shapes are and how far apart they should be from each other:
                 Dim myShapeArray As New List(Of Shape)
-                Dim myWidthTotal As Single = 0
-                Dim myLeftmost As Single = Single.MaxValue
-                Dim myRightmost As Single = Single.MinValue
+                Dim myHeightTotal As Single = 0
+                Dim myTopmost As Single = Single.MaxValue
+                Dim myBottommost As Single = Single.MinValue
                 For Each myShape As Shape In mySR
                     myShapeArray.Add(myShape)
-                    ' Despite their names, these variables hold heights, tops and bottoms.
-                    myWidthTotal = myWidthTotal + myShape.Height
-                    If myShape.Top < myLeftmost Then myLeftmost = myShape.Top
-                    If myShape.Top + myShape.Height > myRightmost Then myRightmost = myShape.Top + myShape.Height
+                    myHeightTotal = myHeightTotal + myShape.Height
+                    If myShape.Top < myTopmost Then myTopmost = myShape.Top
+                    If myShape.Top + myShape.Height > myBottommost Then myBottommost = myShape.Top + myShape.Height
                 Next
 
-                Dim myTotalWidth As Single = myWidthTotal + (myShapeCount - 1) * myMargin
-                Dim myCenterpoint As Single = myLeftmost + (myRightmost - myLeftmost - myTotalWidth) / 2
+                Dim myTotalHeight As Single = myHeightTotal + (myShapeCount - 1) * myMargin
+                Dim myCenterpoint As Single = myTopmost + (myBottommost - myTopmost - myTotalHeight) / 2
 
                 Dim myPos As Single = myCenterpoint
 
