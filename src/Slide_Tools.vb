@@ -131,12 +131,12 @@ Module Slide_Tools
         ' Get the PowerPoint application and the active windowl
         Dim ppt As Application
         ppt = CreateObject("PowerPoint.Application")
-        Dim ab As DocumentWindow
-        ab = ppt.ActiveWindow
+        Dim activeWindow As DocumentWindow
+        activeWindow = ppt.ActiveWindow
 
         ' Check if there is a shape selected
-        If ab.Selection.Type = PpSelectionType.ppSelectionShapes Then
-            For Each s In ab.Selection.ShapeRange
+        If activeWindow.Selection.Type = PpSelectionType.ppSelectionShapes Then
+            For Each s In activeWindow.Selection.ShapeRange
                 ' The colour integer keeps red in the low byte, then green, then blue. For
                 ' example, RGB(255, 153, 51) is 255 + 153*256 + 51*65536 = 3381759, which splits
                 ' back into 255, 153 and 51.
