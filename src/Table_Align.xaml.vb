@@ -63,12 +63,11 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
-                    ' closestCell receives the row index and closestRow the column index.
-                    ' Cell(closestCell, closestRow) reads them in that same order, so any rename
-                    ' must swap both together. Both start at 0 and hold valid 1-based indexes only
-                    ' after the first cell has been compared.
                     Dim closestRow As Integer
+                    ' closestRow receives the row index and closestColumn the column index.
+                    ' Cell(closestRow, closestColumn) reads them in that same order. Both start at 0
+                    ' and hold valid 1-based indexes only after the first cell has been compared.
+                    Dim closestColumn As Integer
                     ' Starting at Single.MaxValue lets the first cell examined always become the
                     ' current best.
                     Dim minDistance As Single = Single.MaxValue
@@ -94,24 +93,24 @@ Public Class Table_Align
                                 ' Strict less-than keeps the earlier cell on a tie, which is the
                                 ' upper row first and then the leftmost column.
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
-                    Dim tableWidth As Single = tbl.Cell(closestCell, closestRow).Shape.Width
-                    Dim tableHeight As Single = tbl.Cell(closestCell, closestRow).Shape.Height
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
+                    Dim cellWidth As Single = tbl.Cell(closestRow, closestColumn).Shape.Width
+                    Dim cellHeight As Single = tbl.Cell(closestRow, closestColumn).Shape.Height
 
                     ' Place the shape at the top left of the closest cell
-                    shp.Left = tableLeft
+                    shp.Left = cellLeft
                     ' With a cell at Left 200, Top 100, the shape's Left becomes 200 and its Top
                     ' 100 whatever its size. A shape larger than the cell spills past the cell's
                     ' right and bottom edges.
-                    shp.Top = tableTop
+                    shp.Top = cellTop
                 Next
             Else
                 ' Handle case where no table is found
@@ -151,8 +150,8 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
                     Dim closestRow As Integer
+                    Dim closestColumn As Integer
                     Dim minDistance As Single = Single.MaxValue
 
                     ' Iterate over each cell in the table to find the one closest to the center of the shape
@@ -170,22 +169,22 @@ Public Class Table_Align
                             ' Update the closest cell if this one is closer
                             If distance < minDistance Then
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
-                    Dim tableHeight As Single = tbl.Cell(closestCell, closestRow).Shape.Height
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
+                    Dim cellHeight As Single = tbl.Cell(closestRow, closestColumn).Shape.Height
 
                     ' Place the shape at the middle left of the closest cell
-                    shp.Left = tableLeft
+                    shp.Left = cellLeft
                     ' A cell at Top 100 with Height 40 and a shape of Height 10 gives 100 + 20 − 5
                     ' = 115. A shape taller than the cell overhangs equally above and below it.
-                    shp.Top = tableTop + (tableHeight / 2) - (shp.Height / 2)
+                    shp.Top = cellTop + (cellHeight / 2) - (shp.Height / 2)
                 Next
             Else
                 ' Handle case where no table is found
@@ -223,8 +222,8 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
                     Dim closestRow As Integer
+                    Dim closestColumn As Integer
                     Dim minDistance As Single = Single.MaxValue
 
                     ' Iterate over each cell in the table to find the one closest to the center of the shape
@@ -242,23 +241,23 @@ Public Class Table_Align
                             ' Update the closest cell if this one is closer
                             If distance < minDistance Then
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
-                    Dim tableHeight As Single = tbl.Cell(closestCell, closestRow).Shape.Height
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
+                    Dim cellHeight As Single = tbl.Cell(closestRow, closestColumn).Shape.Height
 
                     ' Place the shape at the bottom left of the closest cell
-                    shp.Left = tableLeft
+                    shp.Left = cellLeft
                     ' A cell at Top 100 with Height 40 and a shape of Height 10 gives Top 130, so
                     ' the shape's bottom is at 140, the cell's bottom. A shape taller than the
                     ' cell rises above the cell's top.
-                    shp.Top = tableTop + tableHeight - shp.Height
+                    shp.Top = cellTop + cellHeight - shp.Height
                 Next
             Else
                 ' Handle case where no table is found
@@ -295,8 +294,8 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
                     Dim closestRow As Integer
+                    Dim closestColumn As Integer
                     Dim minDistance As Single = Single.MaxValue
 
                     ' Iterate over each cell in the table to find the one closest to the center of the shape
@@ -314,22 +313,22 @@ Public Class Table_Align
                             ' Update the closest cell if this one is closer
                             If distance < minDistance Then
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
                     ' A cell at Left 200 with Width 60 and a shape of Width 20 gives 200 + 30 − 10
                     ' = 220. A shape wider than the cell overhangs equally on both sides.
-                    Dim tableWidth As Single = tbl.Cell(closestCell, closestRow).Shape.Width
+                    Dim cellWidth As Single = tbl.Cell(closestRow, closestColumn).Shape.Width
 
                     ' Place the shape at the top center of the closest cell
-                    shp.Left = tableLeft + (tableWidth / 2) - (shp.Width / 2)
-                    shp.Top = tableTop
+                    shp.Left = cellLeft + (cellWidth / 2) - (shp.Width / 2)
+                    shp.Top = cellTop
                 Next
             Else
                 ' Handle case where no table is found
@@ -367,8 +366,8 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
                     Dim closestRow As Integer
+                    Dim closestColumn As Integer
                     Dim minDistance As Single = Single.MaxValue
 
                     ' Iterate over each cell in the table to find the one closest to the center of the shape
@@ -386,23 +385,23 @@ Public Class Table_Align
                             ' Update the closest cell if this one is closer
                             If distance < minDistance Then
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
-                    Dim tableWidth As Single = tbl.Cell(closestCell, closestRow).Shape.Width
-                    Dim tableHeight As Single = tbl.Cell(closestCell, closestRow).Shape.Height
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
+                    Dim cellWidth As Single = tbl.Cell(closestRow, closestColumn).Shape.Width
+                    Dim cellHeight As Single = tbl.Cell(closestRow, closestColumn).Shape.Height
 
                     ' Place the shape at the center of the closest cell
-                    shp.Left = tableLeft + (tableWidth / 2) - (shp.Width / 2)
+                    shp.Left = cellLeft + (cellWidth / 2) - (shp.Width / 2)
                     ' A cell at (200, 100) sized 60 × 40 and a shape sized 20 × 10 give Left 220
                     ' and Top 115. The shape's centre is then (230, 120), the cell's centre.
-                    shp.Top = tableTop + (tableHeight / 2) - (shp.Height / 2)
+                    shp.Top = cellTop + (cellHeight / 2) - (shp.Height / 2)
                 Next
             Else
                 ' Handle case where no table is found
@@ -440,8 +439,8 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
                     Dim closestRow As Integer
+                    Dim closestColumn As Integer
                     Dim minDistance As Single = Single.MaxValue
 
                     ' Iterate over each cell in the table to find the one closest to the center of the shape
@@ -459,23 +458,23 @@ Public Class Table_Align
                             ' Update the closest cell if this one is closer
                             If distance < minDistance Then
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
-                    Dim tableWidth As Single = tbl.Cell(closestCell, closestRow).Shape.Width
-                    Dim tableHeight As Single = tbl.Cell(closestCell, closestRow).Shape.Height
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
+                    Dim cellWidth As Single = tbl.Cell(closestRow, closestColumn).Shape.Width
+                    Dim cellHeight As Single = tbl.Cell(closestRow, closestColumn).Shape.Height
 
                     ' Place the shape at the bottom center of the closest cell
-                    shp.Left = tableLeft + (tableWidth / 2) - (shp.Width / 2)
+                    shp.Left = cellLeft + (cellWidth / 2) - (shp.Width / 2)
                     ' A cell at (200, 100) sized 60 × 40 and a shape sized 20 × 10 give Left 220
                     ' and Top 130.
-                    shp.Top = tableTop + tableHeight - shp.Height
+                    shp.Top = cellTop + cellHeight - shp.Height
                 Next
             Else
                 ' Handle case where no table is found
@@ -512,8 +511,8 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
                     Dim closestRow As Integer
+                    Dim closestColumn As Integer
                     Dim minDistance As Single = Single.MaxValue
 
                     ' Iterate over each cell in the table to find the one closest to the center of the shape
@@ -531,23 +530,23 @@ Public Class Table_Align
                             ' Update the closest cell if this one is closer
                             If distance < minDistance Then
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
                     ' A cell at Left 200 with Width 60 and a shape of Width 20 gives Left 240, so
                     ' the shape's right edge is at 260, the cell's right edge. A shape wider than
                     ' the cell extends past the cell's left edge.
-                    Dim tableWidth As Single = tbl.Cell(closestCell, closestRow).Shape.Width
+                    Dim cellWidth As Single = tbl.Cell(closestRow, closestColumn).Shape.Width
 
                     ' Place the shape at the top right of the closest cell
-                    shp.Left = tableLeft + tableWidth - shp.Width
-                    shp.Top = tableTop
+                    shp.Left = cellLeft + cellWidth - shp.Width
+                    shp.Top = cellTop
                 Next
             Else
                 ' Handle case where no table is found
@@ -585,8 +584,8 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
                     Dim closestRow As Integer
+                    Dim closestColumn As Integer
                     Dim minDistance As Single = Single.MaxValue
 
                     ' Iterate over each cell in the table to find the one closest to the center of the shape
@@ -604,23 +603,23 @@ Public Class Table_Align
                             ' Update the closest cell if this one is closer
                             If distance < minDistance Then
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
-                    Dim tableWidth As Single = tbl.Cell(closestCell, closestRow).Shape.Width
-                    Dim tableHeight As Single = tbl.Cell(closestCell, closestRow).Shape.Height
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
+                    Dim cellWidth As Single = tbl.Cell(closestRow, closestColumn).Shape.Width
+                    Dim cellHeight As Single = tbl.Cell(closestRow, closestColumn).Shape.Height
 
                     ' Place the shape at the middle right of the closest cell
-                    shp.Left = tableLeft + tableWidth - shp.Width
+                    shp.Left = cellLeft + cellWidth - shp.Width
                     ' A cell at (200, 100) sized 60 × 40 and a shape sized 20 × 10 give Left 240
                     ' and Top 115.
-                    shp.Top = tableTop + (tableHeight / 2) - (shp.Height / 2)
+                    shp.Top = cellTop + (cellHeight / 2) - (shp.Height / 2)
                 Next
             Else
                 ' Handle case where no table is found
@@ -657,8 +656,8 @@ Public Class Table_Align
                     Dim shapeCenterY As Single = shp.Top + (shp.Height / 2)
 
                     ' Initialize the closest cell and reset the minimum distance
-                    Dim closestCell As Integer
                     Dim closestRow As Integer
+                    Dim closestColumn As Integer
                     Dim minDistance As Single = Single.MaxValue
 
                     ' Iterate over each cell in the table to find the one closest to the center of the shape
@@ -676,24 +675,24 @@ Public Class Table_Align
                             ' Update the closest cell if this one is closer
                             If distance < minDistance Then
                                 minDistance = distance
-                                closestCell = rowIndex
-                                closestRow = colIndex
+                                closestRow = rowIndex
+                                closestColumn = colIndex
                             End If
                         Next
                     Next
 
                     ' Get the bounds of the closest cell
-                    Dim tableLeft As Single = tbl.Cell(closestCell, closestRow).Shape.Left
-                    Dim tableTop As Single = tbl.Cell(closestCell, closestRow).Shape.Top
-                    Dim tableWidth As Single = tbl.Cell(closestCell, closestRow).Shape.Width
-                    Dim tableHeight As Single = tbl.Cell(closestCell, closestRow).Shape.Height
+                    Dim cellLeft As Single = tbl.Cell(closestRow, closestColumn).Shape.Left
+                    Dim cellTop As Single = tbl.Cell(closestRow, closestColumn).Shape.Top
+                    Dim cellWidth As Single = tbl.Cell(closestRow, closestColumn).Shape.Width
+                    Dim cellHeight As Single = tbl.Cell(closestRow, closestColumn).Shape.Height
 
                     ' Place the shape at the bottom right of the closest cell
-                    shp.Left = tableLeft + tableWidth - shp.Width
+                    shp.Left = cellLeft + cellWidth - shp.Width
                     ' A cell at (200, 100) sized 60 × 40 and a shape sized 20 × 10 give Left 240
                     ' and Top 130. A shape larger than the cell spills past the cell's left and
                     ' top edges.
-                    shp.Top = tableTop + tableHeight - shp.Height
+                    shp.Top = cellTop + cellHeight - shp.Height
                 Next
             Else
                 ' Handle case where no table is found
