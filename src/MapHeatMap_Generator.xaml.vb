@@ -207,19 +207,19 @@ Public Class MapHeatMap_Generator
             If tbl.Columns.Count <> 2 Then Return
 
             ' ----- Check header -----
-            Dim skipHeader As Integer = 1
+            Dim firstDataRow As Integer = 1
             Dim col2Header As String = tbl.Cell(1, 2).Shape.TextFrame.TextRange.Text.Trim()
             Dim dummyNum As Double
             ' If row 1, column 2 parses as a number, row 1 is data. Otherwise it is a header and
             ' the loop starts at row 2. For example, "Sales" skips row 1, but "1,200" becomes
             ' "1200" and is kept.
             If Not Double.TryParse(col2Header.Replace(",", ""), NumberStyles.Any, CultureInfo.InvariantCulture, dummyNum) Then
-                skipHeader = 2
+                firstDataRow = 2
             End If
 
             ' ----- Build key→double dictionary (case-insensitive keys) -----
             Dim map As New Dictionary(Of String, Double)(StringComparer.InvariantCultureIgnoreCase)
-            For i As Integer = skipHeader To tbl.Rows.Count
+            For i As Integer = firstDataRow To tbl.Rows.Count
                 Try
                     Dim rawKey As String = tbl.Cell(i, 1).Shape.TextFrame.TextRange.Text.Trim()
                     ' Commas are stripped as thousands separators and parsing uses the invariant
@@ -281,16 +281,16 @@ Public Class MapHeatMap_Generator
 
             ' ----- Iterate child shapes: one loop only -----
             For gi = 1 To targetShape.GroupItems.Count
-                Dim grandChild As Microsoft.Office.Interop.PowerPoint.Shape = Nothing
+                Dim groupItem As Microsoft.Office.Interop.PowerPoint.Shape = Nothing
                 Try
                     ' GroupItems is indexed from 1, and an item that cannot be fetched is skipped.
-                    grandChild = targetShape.GroupItems(CObj(gi))
+                    groupItem = targetShape.GroupItems(CObj(gi))
                 Catch
                     Continue For
                 End Try
 
                 ' Compose a candidate key: prefer AlternativeText but accept Name
-                Dim rawCandidate As String = If(String.IsNullOrWhiteSpace(grandChild.AlternativeText), grandChild.Name, grandChild.AlternativeText).Trim()
+                Dim rawCandidate As String = If(String.IsNullOrWhiteSpace(groupItem.AlternativeText), groupItem.Name, groupItem.AlternativeText).Trim()
                 If String.IsNullOrWhiteSpace(rawCandidate) Then Continue For
 
                 ' Split multiple keys (commas) and trim
@@ -333,13 +333,13 @@ Public Class MapHeatMap_Generator
                 ' Apply to PowerPoint shape: ensure Fill is visible and solid
                 Try
                     ' Make sure the Fill is visible/solid before setting color
-                    grandChild.Fill.Visible = Microsoft.Office.Core.MsoTriState.msoTrue
+                    groupItem.Fill.Visible = Microsoft.Office.Core.MsoTriState.msoTrue
                     ' Solid() replaces any gradient or pattern fill, so ForeColor alone decides
                     ' the colour. Transparency 0 keeps an inherited transparency from washing it
                     ' out.
-                    grandChild.Fill.Solid()
-                    grandChild.Fill.Transparency = 0
-                    grandChild.Fill.ForeColor.RGB = ToPptRgb(fillDrawColor)
+                    groupItem.Fill.Solid()
+                    groupItem.Fill.Transparency = 0
+                    groupItem.Fill.ForeColor.RGB = ToPptRgb(fillDrawColor)
                 Catch
                     ' Some odd shape types may not support Fill — ignore
                 End Try
@@ -377,9 +377,9 @@ Public Class MapHeatMap_Generator
         Dim gD As Double = c1.G + (CDbl(c2.G) - CDbl(c1.G)) * t
         Dim bD As Double = c1.B + (CDbl(c2.B) - CDbl(c1.B)) * t
 
-        Dim r As Integer = CInt(Math.Min(255, Math.Max(0, Convert.ToInt32(Math.Round(rD)))))
-        Dim g As Integer = CInt(Math.Min(255, Math.Max(0, Convert.ToInt32(Math.Round(gD)))))
-        Dim b As Integer = CInt(Math.Min(255, Math.Max(0, Convert.ToInt32(Math.Round(bD)))))
+        Dim r As Integer = Math.Min(255, Math.Max(0, Convert.ToInt32(Math.Round(rD))))
+        Dim g As Integer = Math.Min(255, Math.Max(0, Convert.ToInt32(Math.Round(gD))))
+        Dim b As Integer = Math.Min(255, Math.Max(0, Convert.ToInt32(Math.Round(bD))))
 
         Return System.Drawing.Color.FromArgb(255, r, g, b)
     End Function
