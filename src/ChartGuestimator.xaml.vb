@@ -158,9 +158,7 @@ Partial Public Class ChartGuestimator
                         Dim scaledX = xMin + xPoint * (xMax - xMin)
                         Dim scaledY = yMax - yPoint * (yMax - yMin)
 
-                        Dim scaledSize = radius
-
-                        pointList.Add(New Tuple(Of Double?, Double?, Double?)(Math.Round(scaledX, 2), Math.Round(scaledY, 2), Math.Round(scaledSize, 2)))
+                        pointList.Add(New Tuple(Of Double?, Double?, Double?)(Math.Round(scaledX, 2), Math.Round(scaledY, 2), Math.Round(radius, 2)))
                     Else
                         ' A single non-oval selection aborts the whole run, with no table or
                         ' workbook produced and the window left open.
