@@ -119,7 +119,7 @@ Public Class SelectShape
         Dim fillColor As Long = selectedShape.Fill.ForeColor.RGB
         Dim lineColor As Long = selectedShape.Line.ForeColor.RGB
         ' A reference without a text frame gives an empty font name.
-        Dim fontStyle As String = If(selectedShape.HasTextFrame, selectedShape.TextFrame.TextRange.Font.Name, "")
+        Dim fontName As String = If(selectedShape.HasTextFrame, selectedShape.TextFrame.TextRange.Font.Name, "")
         Dim height As Single = selectedShape.Height
         Dim width As Single = selectedShape.Width
 
@@ -150,7 +150,7 @@ Public Class SelectShape
             End If
             ' Unlike Select, a shape with no text frame is kept here when Font Style is ticked;
             ' only shapes with text in a different font are dropped.
-            If FontStyleWV?.IsChecked = True AndAlso shape.HasTextFrame AndAlso shape.TextFrame.TextRange.Font.Name <> fontStyle Then
+            If FontStyleWV?.IsChecked = True AndAlso shape.HasTextFrame AndAlso shape.TextFrame.TextRange.Font.Name <> fontName Then
                 [select] = False
             End If
             If HeightWV IsNot Nothing Then
