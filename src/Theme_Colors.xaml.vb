@@ -54,10 +54,8 @@ Public Class Theme_Colors
                 Dim btn = TryCast(root.FindName(item.Key), Button) ' Button name matches theme color name
                 If btn Is Nothing Then Continue For
 
-                Dim rgb = item.Value
-
                 ' 4. Convert RGB to a Brush
-                Dim btnBrush = RgbToBrush(rgb)
+                Dim btnBrush = RgbToBrush(item.Value)
                 btn.Background = btnBrush
 
                 ' 5. Add a border for visibility
