@@ -190,8 +190,8 @@ Public Class OCRWindow
     Private Sub SendToWordTextMode(text As String)
         Dim wordApp As Word.Application = New Word.Application()
         wordApp.Visible = True
-        Dim wordDply As Word.Documents = wordApp.Documents
-        Dim wordDoc As Word.Document = wordDply.Add()
+        Dim wordDocuments As Word.Documents = wordApp.Documents
+        Dim wordDoc As Word.Document = wordDocuments.Add()
         ' Line endings are unified to LF before splitting. RemoveEmptyEntries drops blank lines,
         ' so paragraph gaps are not kept.
         Dim flatText As String = text.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf)
@@ -308,16 +308,15 @@ Public Class OCRWindow
         Dim selection As String = selectedItem.Tag.ToString()
         Dim bitmap As Bitmap = CaptureImage()
         If bitmap IsNot Nothing Then
-            Dim loading_1 = New CCloading1 With {.LoadingMessage = "Scanning"}
-            loading_1.Show()
+            Dim loading = New CCloading1 With {.LoadingMessage = "Scanning"}
+            loading.Show()
 
             Try
                 Dim finalOutText As String
                 If selection.Contains("table") Then
                     finalOutText = Await RunOcrWithOpenAI(bitmap, selection)
                 Else
-                    Dim plaintext As String = Await RunOcrWithOpenAI(bitmap, selection)
-                    finalOutText = plaintext
+                    finalOutText = Await RunOcrWithOpenAI(bitmap, selection)
                 End If
 
                 Select Case selection
@@ -342,10 +341,10 @@ Public Class OCRWindow
                         SendKeys.SendWait("^v")
                 End Select
 
-                loading_1.Close()
+                loading.Close()
                 Me.Close()
             Catch ex As Exception
-                loading_1.Close()
+                loading.Close()
                 System.Windows.MessageBox.Show("OCR failed: " & ex.Message)
             Finally
                 bitmap.Dispose()

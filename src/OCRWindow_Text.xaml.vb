@@ -17,8 +17,7 @@ Public Class OCRWindow_Text
     Dim defaultFolder As String = appData & "\Wellelin Inc\WellelinSetup\Resources\TessData\"
     Private Function CaptureImage() As Bitmap
         Dim overlay As New ScreenCaptureOverlay()
-        Dim resultOverlay = overlay.ShowDialog()
-        If resultOverlay = True Then
+        If overlay.ShowDialog() = True Then
             Dim region = overlay.SelectedRegion
             ' Width and height must be positive, or the Bitmap constructor throws
             ' ArgumentException. The region is in screen coordinates, as CopyFromScreen expects.
