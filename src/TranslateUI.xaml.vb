@@ -124,8 +124,7 @@ Public Class TranslateUI
     ''' </summary>
     Public Async Function CallTranslateAPIAsync(ByVal Text As String, ByVal targetLanguage As String) As Task(Of String)
         Try
-            Dim result As String = Await TranslateTextAsync(Text, targetLanguage)
-            Return result
+            Return Await TranslateTextAsync(Text, targetLanguage)
 
         Catch ocEx As OperationCanceledException
             Return "Translation Canceled"
@@ -294,21 +293,21 @@ Public Class TranslateUI
             Select Case selectedAction
                 Case "PresentationValue"
                     ' Save the current presentation with a new name prefixed by 'Translated_'
-                    Dim transPresentation = POWER_APP.ActivePresentation
-                    Dim currentFilePath As String = transPresentation.FullName
+                    Dim sourcePresentation = POWER_APP.ActivePresentation
+                    Dim currentFilePath As String = sourcePresentation.FullName
                     Dim fileDirectory As String = System.IO.Path.GetDirectoryName(currentFilePath)
                     Dim fileNameWithoutExtension As String = System.IO.Path.GetFileNameWithoutExtension(currentFilePath)
                     Dim newFilePath As String = System.IO.Path.Combine(fileDirectory, String.Format("Translated_{0}.pptx", fileNameWithoutExtension))
 
                     ' Save the translated presentation as a new file
-                    transPresentation.SaveCopyAs(newFilePath, PpSaveAsFileType.ppSaveAsDefault, MsoTriState.msoTriStateMixed)
+                    sourcePresentation.SaveCopyAs(newFilePath, PpSaveAsFileType.ppSaveAsDefault, MsoTriState.msoTriStateMixed)
                     TRANSLATED_PRESENTATION = POWER_APP.Presentations.Open(newFilePath, MsoTriState.msoFalse, MsoTriState.msoFalse, MsoTriState.msoTrue)
 
-                    For Each originalSlide As Slide In TRANSLATED_PRESENTATION.Slides
-                        For shapeIndex As Integer = 1 To originalSlide.Shapes.Count
-                            Await ProcessShapeAsync(originalSlide.Shapes(shapeIndex), targetLanguage)
+                    For Each translatedSlide As Slide In TRANSLATED_PRESENTATION.Slides
+                        For shapeIndex As Integer = 1 To translatedSlide.Shapes.Count
+                            Await ProcessShapeAsync(translatedSlide.Shapes(shapeIndex), targetLanguage)
                         Next
-                        AddTranslatedLabel_AllPresentation(originalSlide)
+                        AddTranslatedLabel_AllPresentation(translatedSlide)
                     Next
 
                 Case "SelectedSlidesValue"
