@@ -176,13 +176,13 @@ Public Class SendSlides
 
                 ' Insert the description at the top of the body
                 Dim inspector As Object = .GetInspector
-                Dim wdApp As Object = inspector.WordEditor
+                Dim wordDoc As Object = inspector.WordEditor
                 Dim description As String = "<Description>"
                 If DateAndTime.IsChecked = True Then
                     description = description & vbCr & "Due: " & DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss")
                 End If
                 ' InsertBefore puts the text ahead of any existing body content.
-                wdApp.Range.InsertBefore(description)
+                wordDoc.Range.InsertBefore(description)
             End With
 
             ' Force garbage collection

@@ -362,7 +362,7 @@ Partial Public Class SlidePicker
     ''' exits add nothing.
     ''' </summary>
     Private Async Function ProcessSlidesAndSendEmailAsync(loadingWindow As CCloading1) As Task
-        Dim appLoader As Boolean = False
+        Dim presentationCreated As Boolean = False
         Dim tempFilePath As String
         Try
             ' Update the custom window's message on the UI thread
@@ -395,8 +395,8 @@ Partial Public Class SlidePicker
             If String.IsNullOrEmpty(emailAddress) Then Exit Function
 
             ' Create presentation
-            appLoader = Await CreatePresentationAsync(tempFilePath, loadingWindow)
-            If Not appLoader Then Exit Function
+            presentationCreated = Await CreatePresentationAsync(tempFilePath, loadingWindow)
+            If Not presentationCreated Then Exit Function
 
             ' Prepare email
             Await PrepareOutlookEmailAsync(emailAddress, tempFilePath, fileName)
@@ -484,14 +484,14 @@ Partial Public Class SlidePicker
     End Function
     Private Async Function CreatePresentationAsync(tempFilePath As String, loadingWindow As CCloading1) As Task(Of Boolean)
         Return Await Task.Run(Function()
-                                  Dim appLoader As Boolean = False
+                                  Dim presentationCreated As Boolean = False
                                   Try
                                       ' Use the class-level CreatePresentationSafe method directly
                                       Dispatcher.Invoke(Sub()
                                                             ' The work runs back on the UI thread, where
                                                             ' SlideList and the windows live. Task.Run only
                                                             ' moves the waiting off it.
-                                                            appLoader = CreatePresentationSafe(tempFilePath, loadingWindow)
+                                                            presentationCreated = CreatePresentationSafe(tempFilePath, loadingWindow)
                                                         End Sub)
                                   Catch ex As Exception
                                       Dispatcher.Invoke(Sub()
@@ -501,7 +501,7 @@ Partial Public Class SlidePicker
                                       Return False
                                   End Try
 
-                                  Return appLoader
+                                  Return presentationCreated
                               End Function)
     End Function
 
@@ -528,17 +528,17 @@ Partial Public Class SlidePicker
                                ' Use the retry mechanism for the GetInspector and WordEditor calls
                                Dim inspector As Object = RetryComCall(Function() email.GetInspector(), retries:=3, delayMs:=500)
                                Dim wordDoc As Object = RetryComCall(Function() inspector.WordEditor(), retries:=3, delayMs:=500)
-                               Dim insertHtml As String = "<Description>"
+                               Dim description As String = "<Description>"
                                ' The checkbox belongs to the UI thread, so it is read through the
                                ' Dispatcher from inside Task.Run.
                                Dispatcher.Invoke(Sub()
                                                      If Me.DateAndTime.IsChecked Then
-                                                         insertHtml = insertHtml & vbCr & "Due: " & DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss")
+                                                         description = description & vbCr & "Due: " & DateTime.Now.ToString("MM/dd/yyyy HH:mm:ss")
                                                      End If
                                                  End Sub)
 
                                ' Insert the text at the start of the email body
-                               wordDoc.Range().InsertBefore(insertHtml)
+                               wordDoc.Range().InsertBefore(description)
                            Catch ex As Exception
                                MessageBox.Show("Failed to insert email body: " & ex.Message)
                            End Try
