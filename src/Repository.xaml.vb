@@ -76,11 +76,11 @@ Public Class Repository
                     bitmap.Freeze()
 
                     Dim slideIndex As Integer = ExtractSlideIndex(filePath)
-                    ' Category is the whole file name, so "Maps_3.png" becomes category "Maps_3".
-                    ' Each thumbnail therefore appears as its own entry in the selector.
-                    Dim category As String = Path.GetFileNameWithoutExtension(filePath)
+                    ' slideName is the whole file name, so "Maps_3.png" becomes "Maps_3". It fills
+                    ' Name and ObjectName; Category, which the selector lists, is groupName.
+                    Dim slideName As String = Path.GetFileNameWithoutExtension(filePath)
 
-                    allItems.Add(New RepositoryVM(category, bitmap, filePath, slideIndex, category, groupName))
+                    allItems.Add(New RepositoryVM(slideName, bitmap, filePath, slideIndex, slideName, groupName))
                 Next
 
                 ' Populate group filters
@@ -173,21 +173,21 @@ Public Class Repository
         Dim pptApp As Microsoft.Office.Interop.PowerPoint.Application = CType(Marshal.GetActiveObject("PowerPoint.Application"),
             Microsoft.Office.Interop.PowerPoint.Application)
         Dim pptPresentation As Microsoft.Office.Interop.PowerPoint.Presentation = pptApp.ActivePresentation
-        Dim customSlide As Microsoft.Office.Interop.PowerPoint.Slide = Nothing
+        Dim anchorSlide As Microsoft.Office.Interop.PowerPoint.Slide = Nothing
 
         ' Get current active slide
         If pptApp.ActiveWindow IsNot Nothing AndAlso pptApp.ActiveWindow.Selection IsNot Nothing Then
             ' Only a slide selection in the thumbnail pane counts. Text or shape selections fall
             ' through to the last slide.
             If pptApp.ActiveWindow.Selection.Type = PpSelectionType.ppSelectionSlides Then
-                customSlide = pptApp.ActiveWindow.Selection.SlideRange(1)
+                anchorSlide = pptApp.ActiveWindow.Selection.SlideRange(1)
             End If
         End If
 
         ' Fallback: use last slide if no selection
-        If customSlide Is Nothing Then
+        If anchorSlide Is Nothing Then
             If pptPresentation.Slides.Count > 0 Then
-                customSlide = pptPresentation.Slides(pptPresentation.Slides.Count)
+                anchorSlide = pptPresentation.Slides(pptPresentation.Slides.Count)
             Else
                 MessageBox.Show("No slides in the current presentation.")
                 Return
@@ -196,8 +196,8 @@ Public Class Repository
         For Each si In repositoryItems.Where(Function(i) i.IsChecked)
 
             ' Clean file name by removing unwanted characters and extra spaces
-            Dim folderName As String = GetPptFileName(si.FilePath).Replace(",", "").Replace("  ", " ").Trim()
-            Dim pptFile As String = folderName + ".pptx"
+            Dim deckName As String = GetPptFileName(si.FilePath).Replace(",", "").Replace("  ", " ").Trim()
+            Dim pptFile As String = deckName + ".pptx"
             Dim defaultPptPath As String = Path.Combine(defaultFolder, pptFile)
 
             If Not File.Exists(defaultPptPath) Then
@@ -225,16 +225,16 @@ Public Class Repository
                 Dim pastedSlide As Microsoft.Office.Interop.PowerPoint.Slide = pptPresentation.Slides.Paste(-1)(1)
 
                 ' Insert directly after the current slide
-                Dim newPosition As Integer = customSlide.SlideIndex + 1
+                Dim newPosition As Integer = anchorSlide.SlideIndex + 1
                 ' The paste puts the new slide last, and MoveTo rejects positions beyond the slide
                 ' count.
                 If newPosition > pptPresentation.Slides.Count Then newPosition = pptPresentation.Slides.Count
-                ' With customSlide moved forward after each insert, checked slides keep their list
+                ' With anchorSlide moved forward after each insert, checked slides keep their list
                 ' order right after the starting slide.
                 pastedSlide.MoveTo(newPosition)
 
-                ' Update customSlide to the newly inserted one for subsequent insertions
-                customSlide = pastedSlide
+                ' Update anchorSlide to the newly inserted one for subsequent insertions
+                anchorSlide = pastedSlide
 
             Catch ex As Exception
                 MessageBox.Show("Error inserting slide from: " & defaultPptPath & vbCrLf & ex.Message, "Insert Error", MessageBoxButton.OK, MessageBoxImage.Error)
