@@ -44,7 +44,7 @@ Public Class Unsplash
     ''' <summary>
     ''' Sets TLS 1.2 for the whole process; it runs before each request.
     ''' </summary>
-    Public Sub ConfigureTls13()
+    Public Sub ConfigureTls12()
         ' For .NET Framework 4.5-4.8
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
     End Sub
@@ -138,7 +138,7 @@ Public Class Unsplash
     Private Async Function SearchUnsplashImagesAsync(query As String) As Task(Of ObservableCollection(Of UnsplashVM))
         Dim results As New ObservableCollection(Of UnsplashVM)
 
-        ConfigureTls13()
+        ConfigureTls12()
 
         Try
             Dim client As New HttpClient()
@@ -206,10 +206,9 @@ Public Class Unsplash
     ''' hosting window.
     ''' </summary>
     Private Async Sub insertButton_Click(sender As Object, e As RoutedEventArgs) Handles insertButton.Click
-        Dim cauk As CCloading1 = New CCloading1()
-        cauk.LoadingMessage = "Inserting"
-        Dim dynamicControl As CCloading1 = cauk
-        dynamicControl.Show()
+        Dim loadingWindow As CCloading1 = New CCloading1()
+        loadingWindow.LoadingMessage = "Inserting"
+        loadingWindow.Show()
         Try
             _pptApp = Globals.ThisAddIn.Application
             Dim presentation As Presentation = _pptApp.ActivePresentation
@@ -232,12 +231,12 @@ Public Class Unsplash
                 win.Close()
             End If
 
-            dynamicControl.Close()
+            loadingWindow.Close()
 
             _pptApp.Activate()
 
         Catch ex As Exception
-            dynamicControl.Close()
+            loadingWindow.Close()
             MsgBox($"Error inserting items into PowerPoint: {ex.Message}")
         End Try
     End Sub
@@ -246,12 +245,11 @@ Public Class Unsplash
     ''' Errors are shown in a message box and not rethrown.
     ''' </summary>
     Private Async Function InsertObjectFromUnsplash(objectId As String, targetPresentation As Microsoft.Office.Interop.PowerPoint.Presentation) As Task
-        ConfigureTls13()
+        ConfigureTls12()
         Dim apiUrl As String = $"https://api.unsplash.com/photos/{objectId}"
-        Dim apiKey As String = UnsplashApiKey
 
         Dim client As New HttpClient()
-        client.DefaultRequestHeaders.Add("Authorization", "Client-ID " & apiKey)
+        client.DefaultRequestHeaders.Add("Authorization", "Client-ID " & UnsplashApiKey)
         Try
             Dim response As HttpResponseMessage = Await client.GetAsync(apiUrl)
 
