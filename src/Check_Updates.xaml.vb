@@ -44,13 +44,13 @@ Public Class Check_Updates
                                    ' Stopped first so the check runs only once per click. The
                                    ' lookup runs off the UI thread, so the window keeps responding.
                                    timer.Stop()
-                                   Dim stoupdate = Await Task.Run(Function() AddInChecker.CheckForUpdates())
+                                   Dim latestVersion = Await Task.Run(Function() AddInChecker.CheckForUpdates())
                                    checking = False
 
 
                                    ' Only an exact match with GlobalData.VersionNow counts as up
                                    ' to date; any other value opens the download window.
-                                   If stoupdate = GlobalData.VersionNow Then
+                                   If latestVersion = GlobalData.VersionNow Then
 
                                        Me.blacktext.Text = "You're Up to Date"
                                        Me.TextUpdate.Text = "You’re all set! " & "The PowerPoint Add-in is already up to date with the latest features and improvements."

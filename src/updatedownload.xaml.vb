@@ -45,8 +45,8 @@ Partial Public Class UpdateDownload
     Private Sub InstallUpdate()
         Try
             Dim zipPath As String = Path.Combine(Path.GetTempPath(), "SelroTroInstaller.zip")
-            Dim runExe As String = ExtractAndRunInstaller(zipPath)
-            Process.Start(runExe)
+            Dim installerPath As String = ExtractAndRunInstaller(zipPath)
+            Process.Start(installerPath)
         Catch ex As Exception
             MsgBox("Error starting the installation: " & ex.Message)
         End Try
